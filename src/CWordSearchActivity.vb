@@ -3595,7 +3595,7 @@ NextStep:
 
             Next
 
-            If ShowAnswers Then
+            If [Global].ShowAnswers Then
 
                 ' Draw the capsules and lines
                 ' __________________________________________________________________________________________
@@ -3711,7 +3711,7 @@ NextStep:
 
                     ' Skip the label if is set to not print in certin situations
                     ' ----------------------------------------------------------------------
-                    If objLabel.Answer AndAlso Not ShowAnswers Then
+                    If objLabel.Answer AndAlso Not [Global].ShowAnswers Then
                         ' Labels flagged Answer are hidden unless ShowAnswers is set.
                         Continue For
                     End If

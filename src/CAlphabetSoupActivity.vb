@@ -886,9 +886,9 @@ Imports System.Xml.XPath
                 Return 'Return if there is an error reading the file.
             End Try
             objXPathNav = objXPathDoc.CreateNavigator
-            ' Elements are matched in the "ValriTec" namespace. Name/Type/Value triples are
+            ' Elements are matched in the "Schoolhouse Technologies" namespace. Name/Type/Value triples are
             ' collected up to three levels deep, to cover the nested property groups.
-            objXPNI1 = objXPathNav.SelectDescendants("ActivitySettings", "ValriTec", True)
+            objXPNI1 = objXPathNav.SelectDescendants("ActivitySettings", "Schoolhouse Technologies", True)
             objXPNI1.MoveNext()
             objXPNI2 = objXPNI1.Current.SelectChildren(XPathNodeType.Element)
             Do While objXPNI2.MoveNext
@@ -1079,7 +1079,7 @@ Imports System.Xml.XPath
             '
             'Load the all words list 
             '
-            objXPNI1 = objXPathNav.SelectDescendants("WordList", "ValriTec", True)
+            objXPNI1 = objXPathNav.SelectDescendants("WordList", "Schoolhouse Technologies", True)
             objXPNI1.MoveNext()
             objXPNI2 = objXPNI1.Current.SelectChildren(XPathNodeType.Element)
             Do While objXPNI2.MoveNext
@@ -1110,7 +1110,7 @@ Imports System.Xml.XPath
             '
             'Load the list file path
             '
-            objXPNI1 = objXPathNav.SelectDescendants("WordListFilePath", "ValriTec", True)
+            objXPNI1 = objXPathNav.SelectDescendants("WordListFilePath", "Schoolhouse Technologies", True)
             objXPNI1.MoveNext()
             objXPNI2 = objXPNI1.Current.SelectChildren(XPathNodeType.Element)
             Do While objXPNI2.MoveNext
@@ -1123,7 +1123,7 @@ Imports System.Xml.XPath
             '
             'Load the active word list - words that actually needs to be drawn on the page
             '
-            objXPNI1 = objXPathNav.SelectDescendants("ActiveWordList", "ValriTec", True)
+            objXPNI1 = objXPathNav.SelectDescendants("ActiveWordList", "Schoolhouse Technologies", True)
             objXPNI1.MoveNext()
             objXPNI2 = objXPNI1.Current.SelectChildren(XPathNodeType.Element)
             Do While objXPNI2.MoveNext
@@ -1172,7 +1172,7 @@ Imports System.Xml.XPath
                 Dim objXPNI1 As XPathNodeIterator
                 Dim objXPNI2 As XPathNodeIterator
                 Dim objXPNI3 As XPathNodeIterator
-                objXPNI1 = objXPathNav.SelectDescendants("ActivityData", "ValriTec", True)
+                objXPNI1 = objXPathNav.SelectDescendants("ActivityData", "Schoolhouse Technologies", True)
                 objXPNI1.MoveNext()
                 objXPNI2 = objXPNI1.Current.SelectChildren(XPathNodeType.Element)
                 Dim objCell As CCell

@@ -1223,7 +1223,7 @@ NextWord:
             ' If your current does not have children there will be trouble.
             ' You cannont get to an element that does not have a parent or a child.
             '************************************************************************************
-            objNodeIterator = objXPathNav.SelectDescendants("ActivitySettings", "ValriTec", True)
+            objNodeIterator = objXPathNav.SelectDescendants("ActivitySettings", "Schoolhouse Technologies", True)
 
             'set the node
             objNodeIterator.MoveNext()
@@ -1363,7 +1363,7 @@ NextWord:
             '************************************************************************************
             'Load the word list
             '************************************************************************************
-            objNodeIterator = objXPathNav.SelectDescendants("WordList", "ValriTec", True)
+            objNodeIterator = objXPathNav.SelectDescendants("WordList", "Schoolhouse Technologies", True)
 
             'set the node
             objNodeIterator.MoveNext()
@@ -1402,7 +1402,7 @@ NextWord:
             '************************************************************************************
             'Load the word list file path
             '************************************************************************************
-            objNodeIterator = objXPathNav.SelectDescendants("WordListFilePath", "ValriTec", True)
+            objNodeIterator = objXPathNav.SelectDescendants("WordListFilePath", "Schoolhouse Technologies", True)
             'set the node
             objNodeIterator.MoveNext()
             objChildNodes = objNodeIterator.Current.SelectChildren(XPathNodeType.Element)
@@ -1418,7 +1418,7 @@ NextWord:
             '************************************************************************************
             'Load the active word list
             '************************************************************************************
-            objNodeIterator = objXPathNav.SelectDescendants("ActiveWordList", "ValriTec", True)
+            objNodeIterator = objXPathNav.SelectDescendants("ActiveWordList", "Schoolhouse Technologies", True)
             'set the node
             objNodeIterator.MoveNext()
             objChildNodes = objNodeIterator.Current.SelectChildren(XPathNodeType.Element)
@@ -1498,7 +1498,7 @@ NextWord:
                 ' You cannont get to an element that does not have a parent or a child.
                 '************************************************************************************
 
-                ParentNodes = XPathNav.SelectDescendants("ActivityData", "ValriTec", True)
+                ParentNodes = XPathNav.SelectDescendants("ActivityData", "Schoolhouse Technologies", True)
 
                 'set the node
                 ParentNodes.MoveNext()

@@ -805,8 +805,8 @@ Public Class CScrambledSentencesActivity : Inherits CSentenceActivity
             objDoc = objFile.CreateNavigator()
 
 
-            ' Only elements in the "ValriTec" namespace URI match.
-            itActivitySettings = objDoc.SelectDescendants("ActivitySettings", "ValriTec", True)
+            ' Only elements in the "Schoolhouse Technologies" namespace URI match.
+            itActivitySettings = objDoc.SelectDescendants("ActivitySettings", "Schoolhouse Technologies", True)
             itActivitySettings.MoveNext()
 
             'Load Labels
@@ -947,7 +947,7 @@ Public Class CScrambledSentencesActivity : Inherits CSentenceActivity
             End If
 
             'Load sentence collection filepath and active sentences
-            itNext = objDoc.SelectDescendants("SentenceCollectionFilePath", "ValriTec", True)
+            itNext = objDoc.SelectDescendants("SentenceCollectionFilePath", "Schoolhouse Technologies", True)
             itNext.MoveNext()
 
             itActivitySettings = itNext.Current.SelectChildren(XPath.XPathNodeType.Element)
@@ -958,7 +958,7 @@ Public Class CScrambledSentencesActivity : Inherits CSentenceActivity
                 End If
             End While
 
-            itNext = objDoc.SelectDescendants("ActiveSentences", "ValriTec", True)
+            itNext = objDoc.SelectDescendants("ActiveSentences", "Schoolhouse Technologies", True)
             itNext.MoveNext()
 
             Dim objTempSentence As CSentence
@@ -1031,7 +1031,7 @@ Public Class CScrambledSentencesActivity : Inherits CSentenceActivity
                 objDoc = objFile.CreateNavigator()
 
 
-                itNext = objDoc.SelectDescendants("ActivityData", "ValriTec", True)
+                itNext = objDoc.SelectDescendants("ActivityData", "Schoolhouse Technologies", True)
                 itNext.MoveNext()
 
                 itLabelData = itNext.Current.SelectChildren(XPath.XPathNodeType.Element)

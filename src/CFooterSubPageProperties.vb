@@ -1,12 +1,9 @@
-Option Strict Off
 Imports System.ComponentModel
-Imports System.Drawing.Design
 
-Public Class CFooterSubPageProperties
-    Inherits CPropertiesBase
-    Public Property Fields As New CFooterFieldsProperties
-    Public Property FooterVisible As String
-    Public Property Line As New CHeaderLineProperties
-    Public Sub SavePropertiesEx(ByVal objXMLTextWriter As System.Xml.XmlTextWriter)
-    End Sub
+''' <summary>
+''' The footer of every page after the first (Footers.SubPageFooter, saved in the AdditionalFooter
+''' section). Same options as the first-page footer.
+''' </summary>
+<Description("Expand to view the options for the footer on subsequent pages."), TypeConverterAttribute(GetType(OptionsConverter))> Public Class CFooterSubPageProperties
+    Inherits CFooterPageProperties
 End Class

@@ -886,10 +886,10 @@ Public Class FWizard
             ' on.
             Options.ActivityName = m_strWorksheetName
             Options.WorksheetTitle = Me.txtWorksheetTitle.Text
-            Me.DialogResult = DialogResult.OK
             ' Must be True before the form closes, so FWizard_Closing does not ask to cancel a
             ' finished wizard.
             m_blnFinished = True
+            Me.DialogResult = DialogResult.OK
             Me.Close()
         Catch ex As Exception
             MExceptionHandler.HandleException(Me.Name, ex)

@@ -1,13 +1,27 @@
 Option Strict Off
-Imports System.ComponentModel
-Imports System.Drawing.Design
 
+''' <summary>
+''' Event data carrying the full path of the text file chosen in the side panel.
+''' </summary>
 Public Class LoadActivityTextEventArgs
     Inherits EventArgs
+
+    Private _filePath As String = String.Empty
+
     Public Sub New()
     End Sub
+
     Public Sub New(ByVal strFilePath As String)
-        FilePath = strFilePath
+        _filePath = strFilePath
     End Sub
-    Public Property FilePath As String
+
+    Public Property FilePath() As String
+        Get
+            Return _filePath
+        End Get
+        Set(ByVal Value As String)
+            _filePath = Value
+        End Set
+    End Property
+
 End Class

@@ -1,10 +1,30 @@
 Option Strict On
 Option Explicit On
 Imports System
-Imports System.Collections
+Imports System.Drawing.Printing
+
+' Stand-in for PrintAdjust, which puts printer settings right before page setup, printing and
+' print preview.
+
 Namespace Global
+''' <summary>
+''' Corrects printer settings that the print dialogs would reject.
+''' </summary>
 Public Class PrintAdjust
-    Public Shared Sub FixPrinterSettings(ByVal settings As System.Drawing.Printing.PrinterSettings)
+    ''' <summary>
+    ''' A printer that is not (or no longer) valid is replaced by the default printer, and a copy
+    ''' count outside what the printer allows is brought back into range.
+    ''' </summary>
+    Public Shared Sub FixPrinterSettings(ByVal settings As PrinterSettings)
+        If settings Is Nothing Then Exit Sub
+        If Not settings.IsValid Then
+            Dim strDefault As String = New PrinterSettings().PrinterName
+            If Not String.IsNullOrEmpty(strDefault) Then settings.PrinterName = strDefault
+        End If
+        If settings.Copies < 1 Then settings.Copies = 1
+        If settings.IsValid AndAlso settings.MaximumCopies > 0 AndAlso settings.Copies > settings.MaximumCopies Then
+            settings.Copies = CShort(settings.MaximumCopies)
+        End If
     End Sub
 End Class
 End Namespace

@@ -1,0 +1,169 @@
+Imports System.Threading
+
+''' <summary>
+''' Starts the program through MStart.Main on a UI thread of its own, as a user starts it, and
+''' answers its dialogs as a user would: Continue on the evaluation screen, close on the purchase
+''' reminder, and the button a test names on a message box. Errors the program reports through
+''' MExceptionHandler (which traces them) are collected in Errors.
+''' </summary>
+Public Class ProgramFixture
+    Implements IDisposable
+
+    Private ReadOnly m_thread As Thread
+    Private ReadOnly m_timer As Timers.Timer
+    Private ReadOnly m_errors As New ErrorListener
+
+    ''' <summary>The button text (without the accelerator) pressed on the next message boxes.</summary>
+    Public Property Answer As String = "OK"
+    ''' <summary>The captions and texts of the message boxes answered so far.</summary>
+    Public ReadOnly Property Messages As New List(Of String)
+
+    Public Sub New()
+        Trace.Listeners.Add(m_errors)
+        m_timer = New Timers.Timer(150)
+        AddHandler m_timer.Elapsed, Sub() AnswerDialogs()
+        m_timer.Start()
+        m_thread = New Thread(AddressOf MStart.Main)
+        m_thread.SetApartmentState(ApartmentState.STA)
+        m_thread.IsBackground = True
+        m_thread.Start()
+        Dim dtmEnd As Date = Now.AddSeconds(90)
+        Do Until Now > dtmEnd
+            Dim frmWorkspace As Form = MStart.Workspace
+            If frmWorkspace IsNot Nothing AndAlso frmWorkspace.IsHandleCreated AndAlso frmWorkspace.Visible _
+               AndAlso MStart.Splash IsNot Nothing AndAlso MStart.Splash.IsDisposed AndAlso Not OpenFormsOf("FBuyNow").Any Then Exit Do
+            Thread.Sleep(100)
+        Loop
+        Thread.Sleep(500)
+    End Sub
+
+    ''' <summary>The errors the program has reported since the last call, which clears them.</summary>
+    Public Function TakeErrors() As List(Of String)
+        SyncLock m_errors.Lines
+            Dim lstErrors As New List(Of String)(m_errors.Lines)
+            m_errors.Lines.Clear()
+            Return lstErrors
+        End SyncLock
+    End Function
+
+    ''' <summary>Runs the action on the program's UI thread and waits for it.</summary>
+    Public Sub Ui(ByVal action As Action)
+        Dim exError As Exception = Nothing
+        MStart.Workspace.Invoke(New MethodInvoker(Sub()
+                                                      Try
+                                                          action()
+                                                      Catch ex As Exception
+                                                          exError = ex
+                                                      End Try
+                                                  End Sub))
+        If exError IsNot Nothing Then Throw New Exception("On the UI thread: " & exError.Message, exError)
+    End Sub
+
+    Public Function Ui(Of T)(ByVal func As Func(Of T)) As T
+        Dim result As T = Nothing
+        Ui(Sub() result = func())
+        Return result
+    End Function
+
+    ''' <summary>Clicks the main window's menu or toolbar item of that name, as a user clicks it.</summary>
+    Public Sub Click(ByVal strName As String)
+        Ui(Sub() FindItem(MStart.Workspace, strName).PerformClick())
+    End Sub
+
+    Public Shared Function FindItem(ByVal frm As Form, ByVal strName As String) As ToolStripItem
+        For Each objStrip As ToolStrip In AllControls(frm).OfType(Of ToolStrip)()
+            Dim objItem As ToolStripItem = FindItem(objStrip.Items, strName)
+            If objItem IsNot Nothing Then Return objItem
+        Next
+        Throw New ArgumentException("No menu or toolbar item named " & strName)
+    End Function
+
+    Private Shared Function FindItem(ByVal items As ToolStripItemCollection, ByVal strName As String) As ToolStripItem
+        For Each objItem As ToolStripItem In items
+            If objItem.Name = strName Then Return objItem
+            If TypeOf objItem Is ToolStripDropDownItem Then
+                Dim objFound As ToolStripItem = FindItem(CType(objItem, ToolStripDropDownItem).DropDownItems, strName)
+                If objFound IsNot Nothing Then Return objFound
+            End If
+        Next
+        Return Nothing
+    End Function
+
+    Public Shared Function AllControls(ByVal ctlParent As Control) As IEnumerable(Of Control)
+        Dim lstControls As New List(Of Control)
+        For Each ctl As Control In ctlParent.Controls
+            lstControls.Add(ctl)
+            lstControls.AddRange(AllControls(ctl))
+        Next
+        Return lstControls
+    End Function
+
+    Public Shared Function OpenFormsOf(ByVal strTypeName As String) As IEnumerable(Of Form)
+        Try
+            Return Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = strTypeName).ToList
+        Catch
+            Return New List(Of Form)
+        End Try
+    End Function
+
+    Private Sub AnswerDialogs()
+        Dim frms As List(Of Form)
+        Try
+            frms = Application.OpenForms.Cast(Of Form).ToList
+        Catch
+            Exit Sub
+        End Try
+        For Each frm As Form In frms
+            If Not frm.IsHandleCreated OrElse Not frm.Visible Then Continue For
+            Select Case frm.GetType.Name
+                Case "FEvaluation"
+                    frm.BeginInvoke(New MethodInvoker(Sub() CType(frm, FEvaluation).btnContinue.PerformClick()))
+                Case "FBuyNow"
+                    frm.BeginInvoke(New MethodInvoker(Sub() frm.Close()))
+                Case "MessageBoxForm"
+                    frm.BeginInvoke(New MethodInvoker(Sub() PressButton(frm)))
+            End Select
+        Next
+    End Sub
+
+    Private Sub PressButton(ByVal frm As Form)
+        If frm.IsDisposed Then Exit Sub
+        Dim buttons As List(Of Button) = AllControls(frm).OfType(Of Button).ToList
+        Dim objButton As Button = buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = Answer)
+        If objButton Is Nothing Then objButton = buttons.FirstOrDefault
+        SyncLock Messages
+            Messages.Add(frm.Text & ": " & MessageText(frm))
+        End SyncLock
+        If objButton IsNot Nothing Then objButton.PerformClick() Else frm.Close()
+    End Sub
+
+    ''' <summary>Mono's message box keeps its text in a private field.</summary>
+    Private Shared Function MessageText(ByVal frm As Form) As String
+        Dim objField As Reflection.FieldInfo = frm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        If objField Is Nothing Then Return ""
+        Return CStr(objField.GetValue(frm))
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_timer.Stop()
+        Trace.Listeners.Remove(m_errors)
+    End Sub
+
+    Private Class ErrorListener
+        Inherits TraceListener
+        Public ReadOnly Lines As New List(Of String)
+        Public Overrides Sub Write(ByVal message As String)
+            WriteLine(message)
+        End Sub
+        Public Overrides Sub WriteLine(ByVal message As String)
+            SyncLock Lines
+                Lines.Add(message)
+            End SyncLock
+        End Sub
+    End Class
+End Class
+
+<CollectionDefinition("Program")>
+Public Class ProgramCollection
+    Implements ICollectionFixture(Of ProgramFixture)
+End Class

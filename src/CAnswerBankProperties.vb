@@ -122,9 +122,9 @@ Public Class CAnswerBankProperties
     End Property
 
     ''' <summary>
-    ''' Writes the options inside the open Property element of the activity, one
-    ''' Property record each (Name, Type, Value), with the records of WBBorder nested under its own
-    ''' Property element. The activity loaders read them 3 levels deep and match them by Name.
+    ''' Writes the group inside the activity's open Property element: one Property record (Name,
+    ''' Type, Value) per option, with the records of WBBorder nested in place of its Value. The
+    ''' activity loaders read the records three levels deep and match them by Name.
     ''' </summary>
     Public Sub SavePropertiesEx(ByVal objXMLTextWriter As System.Xml.XmlTextWriter)
         Try

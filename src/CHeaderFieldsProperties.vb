@@ -11,8 +11,8 @@ Imports PropGridX
     Private m_strModuleName As String = "CHeaderFieldsProperties"
 
 #Region "declarations"
-    Dim _field1 As String = "Name: ______________________________"
-    Dim _field2 As String = "Date: ________________"
+    Dim _field1 As String = "Name: ____________________"
+    Dim _field2 As String = "Date: ____________"
     Dim _field3 As String = String.Empty
     Dim _field4 As String = String.Empty
     ''' <summary>

@@ -15,7 +15,7 @@ Public Class CMissingLetterProperties
     Private m_strModuleName As String = "CMissingLetterProperties"
 
     Private _missingLetters As String = "Vowels"
-    Private _missingLettersCustom As String = ""
+    Private _missingLettersCustom As String = String.Empty
     Private _missingLetterReplacement As String = "Underline"
 
     <PropGridX.DisplayName("Missing Letters"), PropertyOrder(0), TypeConverter(GetType(MissingLettersConverter)), _

@@ -24,7 +24,7 @@ Public Class CPunctuationItemProperties
     Private _apostrophes As String = "No"
     Private _quotations As String = "No"
     Private _uppercase As String = "No"
-    Private _customRemove As String = ""
+    Private _customRemove As String = String.Empty
 
     <PropGridX.DisplayName("Periods"), PropertyOrder(0), TypeConverter(GetType(YesNoConverter)), _
     Description("Indicates whether the periods are removed from the text.")> _
@@ -135,7 +135,7 @@ Public Class CPunctuationItemProperties
     End Property
 
     <PropGridX.DisplayName("Capital Letters"), PropertyOrder(9), TypeConverter(GetType(YesNoConverter)), _
-    Description("Indicates whether the text is changed to lower case.")> _
+    Description("Indicates whether the capital letters are changed to lower case.")> _
     Public Property Uppercase() As String
         Get
             Return _uppercase

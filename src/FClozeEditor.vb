@@ -22,8 +22,9 @@ Public Class FClozeEditor
     Private Shared ReadOnly NumberSpace As String = ChrW(&HA0)
 
     ''' <summary>
-    ''' The passage as the activity holds it, and its words; the text box may store line breaks
-    ''' differently, so its own words (same count and order) give the positions to highlight.
+    ''' The passage as the activity holds it, and which of its words are cut. The text box may store
+    ''' line breaks differently, so the words of its own text (same count and order) give the
+    ''' positions to colour.
     ''' </summary>
     Private m_strText As String = String.Empty
     Private m_colShownWords As MatchCollection
@@ -139,9 +140,6 @@ Public Class FClozeEditor
             m_arrCut = GetCutWords(m_strText, objProperties.ClozeText)
             rtbText.Text = m_strText
             m_colShownWords = GetWords(rtbText.Text)
-            For intIndex As Integer = 0 To m_arrCut.Length - 1
-                If m_arrCut(intIndex) Then ShowWord(intIndex)
-            Next
             cboIncrement.SelectedItem = objProperties.ClozeWordIncrement
             If cboIncrement.SelectedIndex < 0 Then cboIncrement.SelectedIndex = 0
             cboLine.SelectedItem = objProperties.ClozeLine
@@ -151,6 +149,19 @@ Public Class FClozeEditor
             MExceptionHandler.HandleException(m_strModuleName, ex)
         Finally
             m_blnLoading = False
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The cut words are coloured once the text box exists; colours set before that are lost.
+    ''' </summary>
+    Private Sub FClozeEditor_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        Try
+            For intIndex As Integer = 0 To m_arrCut.Length - 1
+                If m_arrCut(intIndex) Then ShowWord(intIndex)
+            Next
+        Catch ex As Exception
+            MExceptionHandler.HandleException(m_strModuleName, ex)
         End Try
     End Sub
 
@@ -179,16 +190,16 @@ Public Class FClozeEditor
     End Function
 
     ''' <summary>
-    ''' Marks word intIndex in the text box as cut (bold red) or not cut (the box's own font).
+    ''' Marks word intIndex in the text box as cut (red) or not cut (the box's own colour).
     ''' </summary>
     Private Sub ShowWord(ByVal intIndex As Integer)
         Dim intCaret As Integer = rtbText.SelectionStart
         rtbText.Select(m_colShownWords(intIndex).Index, m_colShownWords(intIndex).Length)
+        ' Only the colour changes: a bold run would widen the word and reflow the text box on
+        ' every click.
         If m_arrCut(intIndex) Then
-            rtbText.SelectionFont = New Font(rtbText.Font, FontStyle.Bold)
             rtbText.SelectionColor = Color.Red
         Else
-            rtbText.SelectionFont = rtbText.Font
             rtbText.SelectionColor = rtbText.ForeColor
         End If
         ' Putting the caret back where it was keeps the text box from scrolling.

@@ -664,8 +664,8 @@ Public Module MUtilities
     ''' Property element, as &lt;Property&gt;&lt;Name/&gt;&lt;Type/&gt;&lt;Value/&gt;&lt;/Property&gt;
     ''' (Name first: the loaders start an item at Name and keep it at Value). A nested group gets
     ''' its own properties written inside its Property element instead of a Value. Font and Color
-    ''' properties get Name and Type only, as in the activities' own writers; an Image is written
-    ''' with ImageToXML.
+    ''' properties get Name and Type only, as in the activities' own writers (so does a property
+    ''' whose getter fails); an Image is written with ImageToXML.
     ''' </summary>
     Public Sub SaveProperties(ByVal objXMLTextWriter As System.Xml.XmlTextWriter, ByVal objProperties As Object)
         Try
@@ -675,8 +675,19 @@ Public Module MUtilities
                 objXMLTextWriter.WriteStartElement("Property")
                 objXMLTextWriter.WriteElementString("Name", objProperty.Name)
                 objXMLTextWriter.WriteElementString("Type", objProperty.PropertyType.Name)
-                If objProperty.PropertyType IsNot GetType(Font) AndAlso objProperty.PropertyType IsNot GetType(Color) Then
-                    Dim objValue As Object = objProperty.GetValue(objProperties, Nothing)
+                Dim blnHasValue As Boolean = objProperty.PropertyType IsNot GetType(Font) AndAlso objProperty.PropertyType IsNot GetType(Color)
+                Dim objValue As Object = Nothing
+                If blnHasValue Then
+                    Try
+                        objValue = objProperty.GetValue(objProperties, Nothing)
+                    Catch ex As Exception
+                        ' Written without a Value, so loading keeps the current setting, and the
+                        ' elements around it stay whole.
+                        MExceptionHandler.HandleException(m_strModuleName, ex)
+                        blnHasValue = False
+                    End Try
+                End If
+                If blnHasValue Then
                     If TypeOf objValue Is CPropertiesBase Then
                         SaveProperties(objXMLTextWriter, objValue)
                     ElseIf TypeOf objValue Is Image Then

@@ -197,10 +197,11 @@ Public Class EvaluationTests
         WithEvaluationRecord(RecordLines(intStart, intLastRun),
             Sub()
                 Using frmEvaluation As New FEvaluation
-                    frmEvaluation.Show()
+                    ' Raises Load (where FEvaluation decides) without opening a window.
+                    GetType(Form).GetMethod("OnLoad", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+                        .Invoke(frmEvaluation, New Object() {EventArgs.Empty})
                     Assert.Equal(blnContinue, frmEvaluation.btnContinue.Enabled)
                     Assert.Equal(intDaysLeft, frmEvaluation.TrialDaysLeft)
-                    frmEvaluation.Close()
                 End Using
             End Sub)
     End Sub

@@ -1,12 +1,25 @@
 Imports System.Linq
+Imports System.Data
 
+''' <summary>
+''' The square's rule, and save and reopen through the running program (see ProgramFixture). The
+''' worksheets are built on the program's UI thread: Mono's forms must not be made on two threads
+''' at once.
+''' </summary>
+<Collection("Program")>
 Public Class MagicSquareTests
+
+    Private ReadOnly m_program As ProgramFixture
+
+    Public Sub New(ByVal program As ProgramFixture)
+        m_program = program
+    End Sub
 
     ''' <summary>
     ''' A magic square worksheet of the given size over intWords numbered words and clues.
     ''' </summary>
-    Private Shared Function NewActivity(ByVal strSize As String, ByVal intWords As Integer) As CMagicSquareActivity
-        Dim objActivity As New CMagicSquareActivity
+    Private Function NewActivity(ByVal strSize As String, ByVal intWords As Integer) As CMagicSquareActivity
+        Dim objActivity = m_program.Ui(Function() New CMagicSquareActivity)
         ' A size change regenerates the worksheet; here the words are set up first.
         objActivity.LoadingProperties = True
         objActivity.General.MagicSquareSize = strSize
@@ -18,14 +31,6 @@ Public Class MagicSquareTests
             objActivity.WorkingWordList.Add(objWordItem)
         Next
         Return objActivity
-    End Function
-
-    ''' <summary>
-    ''' Each box as "letter=number" in reading order, with the letter as generated (before any case).
-    ''' </summary>
-    Private Shared Function Boxes(ByVal objActivity As CMagicSquareActivity) As String()
-        Return objActivity.ActivityDataTable.Cells.Cast(Of CCell)() _
-            .Select(Function(c) c.Labels("letter").OriginalTextCase & "=" & c.Labels("number").Text).ToArray()
     End Function
 
     <Theory>
@@ -70,25 +75,48 @@ Public Class MagicSquareTests
     End Sub
 
     ''' <summary>
-    ''' Needs the main window the program runs in (settings, progress bar, drawing surface).
+    ''' The size, each box as "letter=number" (the letter as generated, before any case) and the
+    ''' clues in clue order.
     ''' </summary>
+    Private Shared Function Describe(ByVal objActivity As CMagicSquareActivity) As String()
+        Return {objActivity.General.MagicSquareSize} _
+            .Concat(objActivity.ActivityDataTable.Cells.Cast(Of CCell)() _
+                    .Select(Function(c) c.Labels("letter").OriginalTextCase & "=" & c.Labels("number").Text)) _
+            .Concat(objActivity.GetClueList().Cast(Of CWordItem)().Select(Function(w) w.Clue)).ToArray()
+    End Function
+
     <Fact>
     Public Sub SavedSquareReopensAsSaved()
-        MStart.Workspace = New FWorkspace
-        MStart.Workspace.Show()
-        Dim objSaved = NewActivity("4x4", 16)
-        objSaved.GenerateActivityData()
+        Dim strList = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".vwl")
         Dim strPath = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".vws")
+        Dim objWords As New DataTable("Item")
+        For Each strColumn In {"Word", "Level", "Classification", "Clue"}
+            objWords.Columns.Add(strColumn)
+        Next
+        For intWord As Integer = 1 To 16
+            objWords.Rows.Add("word" & intWord, "", "", "clue " & intWord)
+        Next
+        Dim objSet As New DataSet("WordList")
+        objSet.Tables.Add(objWords)
+        objSet.WriteXml(strList)
         Try
-            Assert.True(objSaved.SaveDataToXML(strPath, False))
-            MStart.Workspace.LoadActivity("Magic Square", strPath)
-
-            Dim objOpened = Assert.IsType(Of CMagicSquareActivity)(MStart.Workspace.ActiveActivity)
-            Assert.Equal("4x4", objOpened.General.MagicSquareSize)
-            Assert.Equal(Boxes(objSaved), Boxes(objOpened))
-            Assert.Equal(objSaved.GetClueList().Cast(Of CWordItem)().Select(Function(w) w.Clue), _
-                         objOpened.GetClueList().Cast(Of CWordItem)().Select(Function(w) w.Clue))
+            Dim astrSaved = m_program.Ui(Function()
+                                             MStart.Workspace.LoadActivity("Magic Square")
+                                             Dim objSaved = CType(MStart.Workspace.ActiveActivity, CMagicSquareActivity)
+                                             objSaved.General.MagicSquareSize = "4x4"
+                                             objSaved.Display.LoadWordList(strList)
+                                             objSaved.SaveDataToXML(strPath, False)
+                                             Return Describe(objSaved)
+                                         End Function)
+            Dim astrOpened = m_program.Ui(Function()
+                                              MStart.Workspace.LoadActivity("Magic Square", strPath)
+                                              Return Describe(CType(MStart.Workspace.ActiveActivity, CMagicSquareActivity))
+                                          End Function)
+            Assert.Equal(1 + 16 + 16, astrSaved.Length)
+            Assert.Equal(astrSaved, astrOpened)
+            Assert.Empty(m_program.TakeErrors())
         Finally
+            File.Delete(strList)
             File.Delete(strPath)
         End Try
     End Sub

@@ -1,5 +1,8 @@
 Imports System.Threading
 
+' Mono's Windows Forms must not be driven from several test threads at once.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Starts the program through MStart.Main on a UI thread of its own, as a user starts it, and
 ''' answers its dialogs as a user would: Continue on the evaluation screen, close on the purchase

@@ -63,7 +63,8 @@ Public Class PropertyGroupTests
     ''' </summary>
     <Fact>
     Public Sub EveryPickListHoldsItsPropertysDefault()
-        For Each objType As Type In GetType(CPropertiesBase).Assembly.GetTypes().Where(Function(t) t.IsSubclassOf(GetType(CPropertiesBase)))
+        For Each objType As Type In GetType(CPropertiesBase).Assembly.GetTypes()
+            If Not objType.IsSubclassOf(GetType(CPropertiesBase)) OrElse objType.IsAbstract OrElse objType.GetConstructor(Type.EmptyTypes) Is Nothing Then Continue For
             Dim objGroup As Object = Activator.CreateInstance(objType)
             For Each objProperty As PropertyDescriptor In TypeDescriptor.GetProperties(objGroup)
                 If objProperty.PropertyType Is GetType(String) AndAlso objProperty.Converter.GetStandardValuesSupported(Nothing) Then

@@ -99,6 +99,7 @@ Public Class MagicSquareTests
         Dim objSet As New DataSet("WordList")
         objSet.Tables.Add(objWords)
         objSet.WriteXml(strList)
+        m_program.TakeErrors()
         Try
             Dim astrSaved = m_program.Ui(Function()
                                              MStart.Workspace.LoadActivity("Magic Square")

@@ -20,6 +20,12 @@ Public Class ProgramFixture
     Public Property Answer As String = "OK"
     ''' <summary>The captions and texts of the message boxes answered so far.</summary>
     Public ReadOnly Property Messages As New List(Of String)
+    ''' <summary>
+    ''' What to do with a dialog of the given type name (e.g. a file dialog) when it shows. Each dialog
+    ''' is handed over once, on the UI thread; the handler removes itself when it is done with it.
+    ''' </summary>
+    Public ReadOnly Property Handlers As New Dictionary(Of String, Action(Of Form))
+    Private ReadOnly m_handled As New HashSet(Of Form)
 
     Public Sub New()
         Trace.Listeners.Add(m_errors)
@@ -118,6 +124,14 @@ Public Class ProgramFixture
         End Try
         For Each frm As Form In frms
             If Not frm.IsHandleCreated OrElse Not frm.Visible Then Continue For
+            Dim actHandler As Action(Of Form) = Nothing
+            SyncLock Handlers
+                If Handlers.TryGetValue(frm.GetType.Name, actHandler) AndAlso m_handled.Add(frm) Then
+                    frm.BeginInvoke(New MethodInvoker(Sub() actHandler(frm)))
+                    Continue For
+                End If
+            End SyncLock
+            If actHandler IsNot Nothing Then Continue For
             Select Case frm.GetType.Name
                 Case "FEvaluation"
                     frm.BeginInvoke(New MethodInvoker(Sub() CType(frm, FEvaluation).btnContinue.PerformClick()))

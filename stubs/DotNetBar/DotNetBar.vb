@@ -319,6 +319,7 @@ Namespace Global.DevComponents.DotNetBar
         ''' </summary>
         Friend Overridable Sub ApplyView()
             If m_objView Is Nothing Then Return
+            m_objView.Name = Name
             If Not TypeOf m_objView Is ToolStripControlHost Then m_objView.Text = m_strText
             m_objView.Enabled = m_blnEnabled
             m_objView.Visible = m_blnVisible

@@ -2463,7 +2463,8 @@ Public Class CActivity
     ''' Clears the surface to white, then draws the header, the activity body through Draw, and the
     ''' footer, in that order. Later parts paint over earlier ones where they overlap. Screen
     ''' drawing uses GenericDefault, and printing uses GenericTypographic with the system text
-    ''' rendering. Both use NoClip so text is not cut at its layout rectangle.
+    ''' rendering. Both use NoClip so text is not cut at its layout rectangle. Each is a copy, since
+    ''' GDI+ shares the generic formats with every DrawString that passes none.
     ''' </summary>
     Public Sub PageDraw(ByVal objPage As CPage, ByVal objGraphics As Graphics, ByVal intLeftOffSet As Integer, _
                         ByVal intTopOffSet As Integer, ByVal sngZoom As Single, _
@@ -2476,13 +2477,13 @@ Public Class CActivity
 
             If blnScreenDraw Then
 
-                objStringFormat = StringFormat.GenericDefault
+                objStringFormat = CType(StringFormat.GenericDefault.Clone, StringFormat)
                 objStringFormat.FormatFlags = StringFormatFlags.NoClip
                 objGraphics.TextContrast = 3
 
             Else
 
-                objStringFormat = StringFormat.GenericTypographic
+                objStringFormat = CType(StringFormat.GenericTypographic.Clone, StringFormat)
                 objStringFormat.FormatFlags = StringFormatFlags.NoClip
                 objGraphics.TextRenderingHint = Drawing.Text.TextRenderingHint.SystemDefault
 

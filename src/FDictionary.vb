@@ -88,7 +88,7 @@ Public Class FDictionary
 	Public Sub GetDictionaryItem()
 		Try
 			Dim nCount As Integer
-			Dim nNextItem As Integer
+			Dim nNextItem As Integer = 1
 			Dim strItem As String = String.Empty
 			Dim astrList(1) As String
 

@@ -565,7 +565,7 @@ Public Class FWizard
             workbookFile.WriteComment("Modifying this generated file will probably render it invalid.")
             ' The root element is written in the namespace given here, so a reader of .vwl
             ' files must look for WordList in that same namespace.
-            workbookFile.WriteStartElement("WordList", "Vocabworks Software")
+            workbookFile.WriteStartElement("WordList", "Northwind Learning")
             ' A row whose Word cell is empty, blank or unreadable is skipped. A missing clue
             ' is written as an empty Clue element. Level and Classification are always written
             ' empty.

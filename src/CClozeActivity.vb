@@ -703,7 +703,8 @@ Public Class CClozeActivity
                 ' carrying a DTD fails here.
                 objReaderSettings.DtdProcessing = DtdProcessing.Prohibit
                 objReaderSettings.XmlResolver = Nothing
-                Using objReader As XmlReader = XmlReader.Create(strFilePath, objReaderSettings)
+                ' XmlTextReader keeps the text's CR LF line ends, which the text layout breaks lines on.
+                Using objReader As XmlReader = New XmlTextReader(strFilePath) With {.DtdProcessing = objReaderSettings.DtdProcessing, .XmlResolver = Nothing}
                     xpd = New XPathDocument(objReader)
                 End Using
             Catch ex As Exception

@@ -29,7 +29,8 @@ Partial Public Class CCryptogramActivity
                 ' resources.
                 objReaderSettings.DtdProcessing = System.Xml.DtdProcessing.Ignore
                 objReaderSettings.XmlResolver = Nothing
-                Using objReader As System.Xml.XmlReader = System.Xml.XmlReader.Create(strFilePath, objReaderSettings)
+                ' XmlTextReader keeps the text's CR LF line ends, which the text layout breaks lines on.
+                Using objReader As System.Xml.XmlReader = New System.Xml.XmlTextReader(strFilePath) With {.DtdProcessing = objReaderSettings.DtdProcessing, .XmlResolver = Nothing}
                     objDocument = New System.Xml.XPath.XPathDocument(objReader)
                 End Using
             Catch

@@ -336,8 +336,12 @@ Namespace Global.DevComponents.DotNetBar
         Private Sub View_Click(ByVal sender As Object, ByVal e As EventArgs)
             If SubItems.Count = 0 Then RaiseItemClick()
         End Sub
+        ''' <summary>
+        ''' Mono opens (and reports opening) the drop-down of every menu item on mouse down, even
+        ''' of one without sub-items, whose click follows on mouse up; only real drop-downs count.
+        ''' </summary>
         Private Sub View_DropDownOpening(ByVal sender As Object, ByVal e As EventArgs)
-            If m_blnOpening Then Return
+            If m_blnOpening OrElse SubItems.Count = 0 Then Return
             m_blnOpening = True
             Try
                 RaiseItemClick()

@@ -632,7 +632,7 @@ Friend Class FWorkspace
             If Not MGlobalVariables.[Global].BlockWorksheetSettingsSave Then
                 'Loop through activities and close each.
                 Dim Counter As Integer = 0
-                For Counter = 0 To Activities.Count - 1
+                For Counter = 0 To tabWorkspace.TabPages.Count - 1
                     If CloseActivity() Then
                         e.Cancel = True
                         Exit Sub

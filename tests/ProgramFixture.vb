@@ -28,6 +28,7 @@ Public Class ProgramFixture
     Private ReadOnly m_handled As New HashSet(Of Form)
 
     Public Sub New()
+        SeedDocumentFolders()
         Trace.Listeners.Add(m_errors)
         m_timer = New Timers.Timer(150)
         AddHandler m_timer.Elapsed, Sub() AnswerDialogs()
@@ -44,6 +45,23 @@ Public Class ProgramFixture
             Thread.Sleep(100)
         Loop
         Thread.Sleep(500)
+    End Sub
+
+    ''' <summary>
+    ''' The program seeds its Documents folders on the first start from the data folders beside its
+    ''' exe (Application.StartupPath). Under the test host that path is the host's own folder, so the
+    ''' shipped folders, copied beside the tests, are put in place first, as that first start would.
+    ''' </summary>
+    Private Shared Sub SeedDocumentFolders()
+        Dim strTarget As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "Brightleaf Learning")
+        For Each strName As String In {"Quotations and Riddles", "Text Files", "Sentence Collections", "Word Lists"}
+            Dim strSource As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, strName)
+            If Directory.Exists(Path.Combine(strTarget, strName)) Then Continue For
+            Directory.CreateDirectory(Path.Combine(strTarget, strName))
+            For Each strFile As String In Directory.GetFiles(strSource)
+                File.Copy(strFile, Path.Combine(strTarget, strName, Path.GetFileName(strFile)))
+            Next
+        Next
     End Sub
 
     ''' <summary>The errors the program has reported since the last call, which clears them.</summary>

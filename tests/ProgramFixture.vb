@@ -26,9 +26,10 @@ Public Class ProgramFixture
     ''' </summary>
     Public ReadOnly Property Handlers As New Dictionary(Of String, Action(Of Form))
     Private ReadOnly m_handled As New HashSet(Of Form)
+    Private ReadOnly m_installed As New List(Of String)
 
     Public Sub New()
-        SeedDocumentFolders()
+        InstallDataFolders()
         Trace.Listeners.Add(m_errors)
         m_timer = New Timers.Timer(150)
         AddHandler m_timer.Elapsed, Sub() AnswerDialogs()
@@ -48,18 +49,20 @@ Public Class ProgramFixture
     End Sub
 
     ''' <summary>
-    ''' The program seeds its Documents folders on the first start from the data folders beside its
-    ''' exe (Application.StartupPath). Under the test host that path is the host's own folder, so the
-    ''' shipped folders, copied beside the tests, are put in place first, as that first start would.
+    ''' The program reads its data folders beside its exe (Application.StartupPath): the samples it
+    ''' copies to the Documents folders on the first start, and the dictionaries. Under the test host
+    ''' that path is the host's own folder, so the folders built beside the tests are put there for
+    ''' the run, as the install puts them beside the exe, and taken away again at the end.
     ''' </summary>
-    Private Shared Sub SeedDocumentFolders()
-        Dim strTarget As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "Brightleaf Learning")
-        For Each strName As String In {"Quotations and Riddles", "Text Files", "Sentence Collections", "Word Lists"}
+    Private Sub InstallDataFolders()
+        For Each strName As String In {"Quotations and Riddles", "Text Files", "Sentence Collections", "Word Lists", "Dictionaries"}
             Dim strSource As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, strName)
-            If Directory.Exists(Path.Combine(strTarget, strName)) Then Continue For
-            Directory.CreateDirectory(Path.Combine(strTarget, strName))
+            Dim strTarget As String = Path.Combine(Application.StartupPath, strName)
+            If Directory.Exists(strTarget) OrElse Not Directory.Exists(strSource) Then Continue For
+            Directory.CreateDirectory(strTarget)
+            m_installed.Add(strTarget)
             For Each strFile As String In Directory.GetFiles(strSource)
-                File.Copy(strFile, Path.Combine(strTarget, strName, Path.GetFileName(strFile)))
+                File.Copy(strFile, Path.Combine(strTarget, Path.GetFileName(strFile)))
             Next
         Next
     End Sub
@@ -182,6 +185,9 @@ Public Class ProgramFixture
     Public Sub Dispose() Implements IDisposable.Dispose
         m_timer.Stop()
         Trace.Listeners.Remove(m_errors)
+        For Each strFolder As String In m_installed
+            Directory.Delete(strFolder, True)
+        Next
     End Sub
 
     Private Class ErrorListener

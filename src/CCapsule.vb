@@ -216,15 +216,16 @@ Public Class CCapsule
     End Sub
 
     ''' <summary>
-    ''' Sets LineL and LineR parallel to the centre line at CellWidth / 2 on either side, and the two
-    ''' end curves bulging half a cell beyond the first and last centres, all in screen units
+    ''' Sets LineL and LineR parallel to the centre line at 0.4 CellWidth on either side, inside the
+    ''' letter cells (at CellWidth / 2 the grid lines drawn over the cells would hide them), and the two
+    ''' end curves bulging as far beyond the first and last centres, all in screen units
     ''' (page value * zoom - offset). A one-letter capsule (both ends the same) becomes a circle.
     ''' </summary>
     Public Sub GetCapsuleDimensions(ByVal sngZoom As Single, ByVal intLeftOffSet As Integer, ByVal intTopOffSet As Integer)
         Try
             Dim ptStart As PointF = ToScreen(X1, Y1, sngZoom, intLeftOffSet, intTopOffSet)
             Dim ptEnd As PointF = ToScreen(X2, Y2, sngZoom, intLeftOffSet, intTopOffSet)
-            Dim sngRadius As Single = CellWidth / 2 * sngZoom
+            Dim sngRadius As Single = CellWidth * 0.4F * sngZoom
 
             ' Unit vector from the first letter to the last; any direction does for one letter.
             Dim sngLength As Single = CSng(Math.Sqrt((ptEnd.X - ptStart.X) ^ 2 + (ptEnd.Y - ptStart.Y) ^ 2))

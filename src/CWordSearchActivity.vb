@@ -1118,11 +1118,11 @@ Public Class CWordSearchActivity
 
                 ' Set the size of the columns
                 ' ____________________________________________________________________________________
-                IColumns = MyGrid.Columns.Count - (MyGrid.Columns.Count \ 3 * 2)
+                IColumns = MyGrid.Columns.Count - ((MyGrid.Columns.Count \ 3) * 2)
 
                 ' Set the size of the rows
                 ' ____________________________________________________________________________________
-                iRows = MyGrid.Rows.Count - (MyGrid.Rows.Count \ 3 * 2)
+                iRows = MyGrid.Rows.Count - ((MyGrid.Rows.Count \ 3) * 2)
 
                 ' Set up the first column
                 ' Only black out if square is in the frame

@@ -30,6 +30,14 @@ Public Class FBadWordOptions
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A simple combo shows its list all the time, so Windows gives it Enter, which KeyUp above
+    ''' takes as "add the word". Mono passes Enter on to the OK button unless it is marked as input.
+    ''' </summary>
+    Private Sub cboBadWords_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles cboBadWords.PreviewKeyDown
+        If e.KeyCode = Keys.Enter Then e.IsInputKey = True
+    End Sub
+
     Private Sub btnOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOk.Click
         Try
             Dim i As Integer

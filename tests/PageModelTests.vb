@@ -8,19 +8,19 @@ Imports System.Xml
 Public Class PageModelTests
 
     <Fact>
-    Public Sub CapsuleSidesAreParallelHalfACellAwayOnScreen()
+    Public Sub CapsuleSidesAreParallelInsideTheCellOnScreen()
         ' From (100, 100) to (130, 140) in page units: a 3-4-5 slope. At zoom 2 with offsets
-        ' (10, 20) the centres are (190, 180) and (250, 260), and half a cell is 10.
+        ' (10, 20) the centres are (190, 180) and (250, 260), and 0.4 of a cell is 8.
         Dim objCapsule As New CCapsule With {.X1 = 100, .Y1 = 100, .X2 = 130, .Y2 = 140, .CellWidth = 10}
         objCapsule.GetCapsuleDimensions(2, 10, 20)
 
-        AssertLine(objCapsule.LineL, 198, 174, 258, 254)
-        AssertLine(objCapsule.LineR, 182, 186, 242, 266)
-        ' The end curves join the sides and bulge half a cell beyond the first and last centres.
-        Assert.Equal(New PointF(198, 174), objCapsule.BezierStart.Point1)
-        Assert.Equal(New PointF(182, 186), objCapsule.BezierStart.Point4)
-        AssertPoint(BezierMiddle(objCapsule.BezierStart), 184, 172)
-        AssertPoint(BezierMiddle(objCapsule.BezierEnd), 256, 268)
+        AssertLine(objCapsule.LineL, 196.4, 175.2, 256.4, 255.2)
+        AssertLine(objCapsule.LineR, 183.6, 184.8, 243.6, 264.8)
+        ' The end curves join the sides and bulge as far beyond the first and last centres.
+        AssertPoint(objCapsule.BezierStart.Point1, 196.4, 175.2)
+        AssertPoint(objCapsule.BezierStart.Point4, 183.6, 184.8)
+        AssertPoint(BezierMiddle(objCapsule.BezierStart), 185.2, 173.6)
+        AssertPoint(BezierMiddle(objCapsule.BezierEnd), 254.8, 266.4)
 
         objCapsule.GetLineDimensions(2, 10, 20)
         AssertLine(objCapsule.LineC, 190, 180, 250, 260)
@@ -29,8 +29,8 @@ Public Class PageModelTests
         objCapsule.X2 = 100
         objCapsule.Y2 = 100
         objCapsule.GetCapsuleDimensions(2, 10, 20)
-        AssertPoint(BezierMiddle(objCapsule.BezierStart), 180, 180)
-        AssertPoint(BezierMiddle(objCapsule.BezierEnd), 200, 180)
+        AssertPoint(BezierMiddle(objCapsule.BezierStart), 182, 180)
+        AssertPoint(BezierMiddle(objCapsule.BezierEnd), 198, 180)
     End Sub
 
     <Fact>

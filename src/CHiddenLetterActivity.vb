@@ -1049,6 +1049,7 @@ NextRepeat:
                             'Randomize the letter position number
                             ReDim RandomList(intAnswerLength - 1)
                             RandNumber.RandomNumbers(RandomList)
+                            Array.Sort(RandomList, 0, intHide) ' the same letters hidden give the same string
 
                             strOutput = String.Empty
                             'Create a string representation of the group

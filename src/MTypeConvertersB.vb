@@ -69,7 +69,7 @@ Public Class DecoderTypeConverter
     Inherits CListConverter
     Protected Overrides ReadOnly Property Values() As String()
         Get
-            Return New String() {"Alphabetic", "Numeric", "Numeric Ordered"}
+            Return New String() {"Alphabetic", "Numeric", "Numeric Ordered", "Letter Before", "Letter After"}
         End Get
     End Property
 End Class

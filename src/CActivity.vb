@@ -1921,16 +1921,19 @@ Public Class CActivity
             ' The page number is zero-based while the key is one-based: the first page is number 0
             ' with key "page1".
             objPage = New CPage(Pages.Count)
-            objPage.Top = objPrintPageSettings.Margins.Top
-            objPage.Left = objPrintPageSettings.Margins.Left
 
             If PrinterInstalled() Then
-                objPage.Height = objPrintPageSettings.Bounds.Height - objPrintPageSettings.Margins.Top - _
+                objPage.Top = objPrintPageSettings.Margins.Top
+                objPage.Left = objPrintPageSettings.Margins.Left
+                objPage.Height = PaperBounds(objPrintPageSettings).Height - objPrintPageSettings.Margins.Top - _
                                     objPrintPageSettings.Margins.Bottom
-                objPage.Width = objPrintPageSettings.Bounds.Width - objPrintPageSettings.Margins.Left - _
+                objPage.Width = PaperBounds(objPrintPageSettings).Width - objPrintPageSettings.Margins.Left - _
                                     objPrintPageSettings.Margins.Right
             Else
                 ' Fixed size used when no printer is installed, so pages can still be laid out.
+                ' The worksheet's own margins place it: Mono's PageSettings has none without a printer.
+                objPage.Top = DocumentProperties.MarginsTop
+                objPage.Left = DocumentProperties.MarginsLeft
                 objPage.Height = 950
                 objPage.Width = 750
             End If
@@ -1943,6 +1946,15 @@ Public Class CActivity
         End Try
 
     End Sub
+
+    ''' <summary>
+    ''' The whole sheet in the chosen orientation, as PageSettings.Bounds gives it on Windows
+    ''' (Mono's Bounds leaves the margins out).
+    ''' </summary>
+    Private Shared Function PaperBounds(ByVal objSettings As Printing.PageSettings) As Size
+        If objSettings.Landscape Then Return New Size(objSettings.PaperSize.Height, objSettings.PaperSize.Width)
+        Return New Size(objSettings.PaperSize.Width, objSettings.PaperSize.Height)
+    End Function
 
     ''' <summary>
     ''' Applies the printer, orientation, margins, paper size and paper source stored in
@@ -1997,8 +2009,8 @@ Public Class CActivity
                         PrintDoc.DefaultPageSettings.PaperSize = objPaperSize
                         DocumentProperties.PaperWidth = PrintDoc.DefaultPageSettings.PaperSize.Width
                         DocumentProperties.PaperHeight = PrintDoc.DefaultPageSettings.PaperSize.Height
-                        DocumentProperties.BoundsWidth = PrintDoc.DefaultPageSettings.Bounds.Width
-                        DocumentProperties.BoundsHeight = PrintDoc.DefaultPageSettings.Bounds.Height
+                        DocumentProperties.BoundsWidth = PaperBounds(PrintDoc.DefaultPageSettings).Width
+                        DocumentProperties.BoundsHeight = PaperBounds(PrintDoc.DefaultPageSettings).Height
                         Exit For
                     End If
                 Next
@@ -2038,8 +2050,9 @@ Public Class CActivity
             ' PageSettings margins are in hundredths of an inch. On metric regions they are
             ' multiplied by 2.54 before the dialog shows them, so 100 becomes 254. They are
             ' divided back only when the dialog is cancelled; after OK the dialog's values are
-            ' kept as returned.
-            If RegionInfo.CurrentRegion.IsMetric Then
+            ' kept as returned. Mono's dialog converts to and from millimetres itself.
+            Dim blnMetricFix As Boolean = RegionInfo.CurrentRegion.IsMetric AndAlso Type.GetType("Mono.Runtime") Is Nothing
+            If blnMetricFix Then
                 PageSetupDialog.PageSettings.Margins.Top *= 2.54
                 PageSetupDialog.PageSettings.Margins.Bottom *= 2.54
                 PageSetupDialog.PageSettings.Margins.Left *= 2.54
@@ -2066,14 +2079,14 @@ Public Class CActivity
                 DocumentProperties.MarginsTop = PageSetupDialog.PageSettings.Margins.Top
                 DocumentProperties.MarginsLeft = PageSetupDialog.PageSettings.Margins.Left
                 DocumentProperties.MarginsRight = PageSetupDialog.PageSettings.Margins.Right
-                DocumentProperties.BoundsWidth = PageSetupDialog.PageSettings.Bounds.Width
-                DocumentProperties.BoundsHeight = PageSetupDialog.PageSettings.Bounds.Height
+                DocumentProperties.BoundsWidth = PaperBounds(PageSetupDialog.PageSettings).Width
+                DocumentProperties.BoundsHeight = PaperBounds(PageSetupDialog.PageSettings).Height
 
                 FixFPUa()
                 Return True
 
             Else
-                If RegionInfo.CurrentRegion.IsMetric Then
+                If blnMetricFix Then
                     PageSetupDialog.PageSettings.Margins.Top /= 2.54
                     PageSetupDialog.PageSettings.Margins.Bottom /= 2.54
                     PageSetupDialog.PageSettings.Margins.Left /= 2.54
@@ -2411,7 +2424,19 @@ Public Class CActivity
             If Pages.Count > m_intPageNumber Then
                 ' Printing draws at zoom 1 and uses the page margins as offsets. The screen uses
                 ' Zoom instead.
-                PageDraw(Pages(m_intPageNumber), e.Graphics, intLeft, intTop, 1, False)
+                If Type.GetType("Mono.Runtime") Is Nothing Then
+                    PageDraw(Pages(m_intPageNumber), e.Graphics, intLeft, intTop, 1, False)
+                Else
+                    ' Mono's printer graphics place text in points but lines in hundredths of an
+                    ' inch and ignore OriginAtMargins, so the whole sheet is drawn as a picture at
+                    ' three times the size, as Export Page As draws it, and the picture is printed.
+                    Using objSheet As New Bitmap(DocumentProperties.BoundsWidth * 3, DocumentProperties.BoundsHeight * 3)
+                        Using objSheetGraphics As Graphics = Graphics.FromImage(objSheet)
+                            PageDraw(Pages(m_intPageNumber), objSheetGraphics, 0, 0, 3, False)
+                        End Using
+                        e.Graphics.DrawImage(objSheet, 0, 0, DocumentProperties.BoundsWidth, DocumentProperties.BoundsHeight)
+                    End Using
+                End If
             End If
 
             ' Odd and even selections step by two in both the index and the remaining count. With

@@ -219,8 +219,9 @@ Public Class CFrameWordBank
         Try
 
             Dim strFormat As New StringFormat()
-            ' Draws nothing unless the bank belongs to the requested page.
-            If PageNumber = intPageNumber Then
+            ' Draws nothing unless the bank belongs to the requested page and is shown: a bank the
+            ' layout hid keeps its last table.
+            If PageNumber = intPageNumber AndAlso Visible Then
                 CatchFontError()
                 Dim sngBorderWidth As Single
                 Dim sngLeft As Single

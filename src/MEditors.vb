@@ -184,6 +184,20 @@ End Class
 Public Class OpenPictureDialog
     Inherits FileNameEditor
     Private m_strModuleName As String = "OpenPictureDialog"
+    Private m_objDialog As OpenFileDialog
+    ''' <summary>
+    ''' Mono's FileNameEditor leaves EditValue unimplemented, so the dialog is shown here as
+    ''' FileNameEditor shows it: one dialog per editor, set up once by InitializeDialog.
+    ''' </summary>
+    Public Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
+        If m_objDialog Is Nothing Then
+            m_objDialog = New OpenFileDialog
+            InitializeDialog(m_objDialog)
+        End If
+        m_objDialog.FileName = Convert.ToString(value)
+        If m_objDialog.ShowDialog() = DialogResult.OK Then Return m_objDialog.FileName
+        Return value
+    End Function
     Protected Overrides Sub InitializeDialog(ByVal openFileDialog As System.Windows.Forms.OpenFileDialog)
         Try
             With openFileDialog

@@ -1032,7 +1032,8 @@ Friend Class FWorkspace
             intTabSelected = 0
             Dim ActivityToClose As CActivity
             Dim strKey As String
-            strKey = ActiveActivity.ActivityTitle
+            ' Key, not ActivityTitle: a save on closing (CheckIsDirty) renames the title only.
+            strKey = ActiveActivity.Key
             ActiveActivity.SaveActivitySettings()
             ActiveActivity.CloseActivity()
 

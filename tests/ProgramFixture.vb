@@ -76,16 +76,26 @@ Public Class ProgramFixture
         End SyncLock
     End Function
 
-    ''' <summary>Runs the action on the program's UI thread and waits for it.</summary>
+    ''' <summary>
+    ''' Runs the action on the program's UI thread and waits for it, two minutes at most: a window
+    ''' that nobody answers fails the test instead of stopping the run.
+    ''' </summary>
     Public Sub Ui(ByVal action As Action)
+        If Not MStart.Workspace.InvokeRequired Then
+            action()
+            Exit Sub
+        End If
         Dim exError As Exception = Nothing
-        MStart.Workspace.Invoke(New MethodInvoker(Sub()
-                                                      Try
-                                                          action()
-                                                      Catch ex As Exception
-                                                          exError = ex
-                                                      End Try
-                                                  End Sub))
+        Dim objResult As IAsyncResult = MStart.Workspace.BeginInvoke(New MethodInvoker(Sub()
+                                                                                           Try
+                                                                                               action()
+                                                                                           Catch ex As Exception
+                                                                                               exError = ex
+                                                                                           End Try
+                                                                                       End Sub))
+        If Not objResult.AsyncWaitHandle.WaitOne(TimeSpan.FromMinutes(2)) Then
+            Throw New TimeoutException("The program's UI thread did not answer; open windows: " & String.Join(", ", OpenFormsOf(Nothing).Select(Function(f) f.GetType.Name)))
+        End If
         If exError IsNot Nothing Then Throw New Exception("On the UI thread: " & exError.Message, exError)
     End Sub
 
@@ -130,7 +140,7 @@ Public Class ProgramFixture
 
     Public Shared Function OpenFormsOf(ByVal strTypeName As String) As IEnumerable(Of Form)
         Try
-            Return Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = strTypeName).ToList
+            Return Application.OpenForms.Cast(Of Form).Where(Function(f) strTypeName Is Nothing OrElse f.GetType.Name = strTypeName).ToList
         Catch
             Return New List(Of Form)
         End Try

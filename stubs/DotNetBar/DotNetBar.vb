@@ -519,6 +519,10 @@ Namespace Global.DevComponents.DotNetBar
         Private ReadOnly m_objCombo As New ToolStripComboBox()
         Public Sub New(ByVal name As String)
             Me.Name = name
+            ' Mono's ToolStripControlHost finalizer disposes the hosted control on the finalizer thread,
+            ' which ends the program with an unhandled exception when it exits. The strip that shows
+            ' the host disposes it.
+            GC.SuppressFinalize(m_objCombo)
             AddHandler m_objCombo.SelectedIndexChanged, AddressOf Combo_Changed
             AddHandler m_objCombo.KeyDown, AddressOf Combo_KeyDown
         End Sub
@@ -558,6 +562,7 @@ Namespace Global.DevComponents.DotNetBar
         Private ReadOnly m_objProgress As New ToolStripProgressBar()
         Public Sub New(ByVal name As String)
             Me.Name = name
+            GC.SuppressFinalize(m_objProgress) ' as in ComboBoxItem
         End Sub
         ''' <summary>
         ''' The size in pixels, applied when a bar shows the item.

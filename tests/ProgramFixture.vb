@@ -1,7 +1,17 @@
 Imports System.Threading
 
-' Mono's Windows Forms must not be driven from several test threads at once.
+' Mono's Windows Forms must not be driven from several test threads at once, and the classes that
+' use the program's types without its window run before the "Program" collection starts it, so that
+' none of them measures or draws beside its UI thread.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+<Assembly: TestCollectionOrderer("ZallaLor.VocabularyWF3.Tests.ProgramLast", "VocabularyWF3.Tests")>
+
+Public Class ProgramLast
+    Implements ITestCollectionOrderer
+    Public Function OrderTestCollections(ByVal collections As IEnumerable(Of Abstractions.ITestCollection)) As IEnumerable(Of Abstractions.ITestCollection) Implements ITestCollectionOrderer.OrderTestCollections
+        Return collections.OrderBy(Function(c) c.DisplayName = "Program")
+    End Function
+End Class
 
 ''' <summary>
 ''' Starts the program through MStart.Main on a UI thread of its own, as a user starts it, and

@@ -364,10 +364,10 @@ Public Class WorksheetFileTests
             Dim strShown As String = Shell("xdotool search --onlyvisible --name ' Evaluation$'")
             objProgram = StartProgram(strFile, strHome)
             Dim strDefaults As Func(Of String) = Function() Directory.GetFiles(strHome, "lined.xml", SearchOption.AllDirectories).FirstOrDefault
-            ' A click on the empty part of the new program's worksheet list, then Ctrl held down for F4, sent
-            ' to its main window (the one not shown before it started).
+            ' A click on the empty part of the new program's worksheet list, then Ctrl+F4 typed into its
+            ' main window (the one not shown before it started), given the keyboard focus.
             Assert.True(RepeatUntil("for w in $(xdotool search --onlyvisible --name ' Evaluation$'); do grep -qx $w <<< '" & strShown &
-                                    "' || { xdotool mousemove --window $w 100 800 click 1 sleep 0.3 keydown --window $w ctrl sleep 0.3 key --window $w F4 sleep 0.3 keyup --window $w ctrl; }; done", Function() strDefaults() IsNot Nothing))
+                                    "' || { xdotool mousemove --window $w 100 800 click 1 sleep 0.3 windowfocus $w sleep 0.3 key ctrl+F4; }; done", Function() strDefaults() IsNot Nothing))
             Threading.Thread.Sleep(1000)
             Assert.Contains("<Value>Title from the command line</Value>", File.ReadAllText(strDefaults()))
         Finally

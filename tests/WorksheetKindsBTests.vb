@@ -180,7 +180,8 @@ Public Class WorksheetKindsBTests
     <InlineData("Word Search")>
     Public Sub BadWordInThePuzzleIsReported(ByVal strKind As String)
         Dim objActivity = Open(Of CWordListActivity)(strKind, "Weather")
-        ' Three letters the puzzle shows in a line: the start of its first jumble or grid row.
+        ' Three letters the puzzle shows in a line: the start of its first jumble or grid row. The other
+        ' word is too long to turn up among the random letters.
         Dim strPiece = m_program.Ui(Function()
                                         Select Case True
                                             Case TypeOf objActivity Is CJumblesActivity
@@ -193,7 +194,7 @@ Public Class WorksheetKindsBTests
                                     End Function).Substring(0, 3)
         Dim objChecker = CType(CallByName(objActivity, "BadWordChecker", CallType.Get), CBadWordCheckProperties)
         Dim lstReported As New List(Of String)
-        For Each strBadWord In {StrReverse(strPiece).ToLower, "qqzx"}
+        For Each strBadWord In {StrReverse(strPiece).ToLower, "qzxqzxqzx"}
             For Each strCheck In {"Yes", "No"}
                 Dim strWord = strBadWord, strOn = strCheck
                 SyncLock m_program.Messages

@@ -344,8 +344,8 @@ Public Class WorksheetFileTests
     End Function
 
     ''' <summary>
-    ''' The program started with a worksheet on its command line opens it: closing its tab with
-    ''' Ctrl+F4 keeps that worksheet's own title among the Lined defaults.
+    ''' The program started with a worksheet on its command line opens it: closing it with
+    ''' File > Close keeps that worksheet's own title among the Lined defaults.
     ''' </summary>
     <Fact>
     Public Sub WorksheetOnTheCommandLineOpensAtStart()
@@ -364,10 +364,10 @@ Public Class WorksheetFileTests
             Dim strShown As String = Shell("xdotool search --onlyvisible --name ' Evaluation$'")
             objProgram = StartProgram(strFile, strHome)
             Dim strDefaults As Func(Of String) = Function() Directory.GetFiles(strHome, "lined.xml", SearchOption.AllDirectories).FirstOrDefault
-            ' A click on the empty part of the new program's worksheet list, then Ctrl+F4 typed into its
-            ' main window (the one not shown before it started), given the keyboard focus.
+            ' File > Close clicked in the new program's main window (the one not shown before it started),
+            ' raised over the test's own. (Keys typed into the second program are sometimes lost under Xvfb.)
             Assert.True(RepeatUntil("for w in $(xdotool search --onlyvisible --name ' Evaluation$'); do grep -qx $w <<< '" & strShown &
-                                    "' || { xdotool mousemove --window $w 100 800 click 1 sleep 0.3 windowfocus $w sleep 0.3 key ctrl+F4; }; done", Function() strDefaults() IsNot Nothing))
+                                    "' || { xdotool windowraise $w mousemove --window $w 28 12 click 1 sleep 0.8 mousemove --window $w 67 58 click 1; }; done", Function() strDefaults() IsNot Nothing))
             Threading.Thread.Sleep(1000)
             Assert.Contains("<Value>Title from the command line</Value>", File.ReadAllText(strDefaults()))
         Finally

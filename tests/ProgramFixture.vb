@@ -77,6 +77,23 @@ Public Class ProgramFixture
         Next
     End Sub
 
+    ''' <summary>Hands the next dialog of that type (see Handlers) to the action, once.</summary>
+    Public Sub Drive(ByVal strType As String, ByVal action As Action(Of Form))
+        SyncLock Handlers
+            Handlers(strType) = Sub(frm)
+                                    SyncLock Handlers
+                                        Handlers.Remove(strType)
+                                    End SyncLock
+                                    action(frm)
+                                End Sub
+        End SyncLock
+    End Sub
+
+    ''' <summary>Clicks the dialog's visible, enabled button with that text (without the accelerator).</summary>
+    Public Shared Sub Press(ByVal frm As Control, ByVal strText As String)
+        AllControls(frm).OfType(Of Button).First(Function(b) b.Visible AndAlso b.Enabled AndAlso b.Text.Replace("&", "") = strText).PerformClick()
+    End Sub
+
     ''' <summary>The errors the program has reported since the last call, which clears them.</summary>
     Public Function TakeErrors() As List(Of String)
         SyncLock m_errors.Lines

@@ -105,23 +105,12 @@ Public Class ViewToolsHelpTests
     ''' <summary>Hands the next dialog of that type to the action, once.</summary>
     Private Sub Drive(ByVal strType As String, ByVal action As Action(Of Form))
         m_lstDriven.Add(strType)
-        SyncLock m_program.Handlers
-            m_program.Handlers(strType) = Sub(frm)
-                                              SyncLock m_program.Handlers
-                                                  m_program.Handlers.Remove(strType)
-                                              End SyncLock
-                                              action(frm)
-                                          End Sub
-        End SyncLock
+        m_program.Drive(strType, action)
     End Sub
 
     Private Shared Function Controls(Of T As Control)(ByVal frm As Control) As List(Of T)
         Return ProgramFixture.AllControls(frm).OfType(Of T)().ToList
     End Function
-
-    Private Shared Sub Press(ByVal frm As Control, ByVal strText As String)
-        Controls(Of Button)(frm).First(Function(b) b.Visible AndAlso b.Text.Replace("&", "") = strText).PerformClick()
-    End Sub
 
     ''' <summary>Answers Mono's file dialog with a file, as a user types its name and presses Open.</summary>
     Private Sub DriveFileDialog(ByVal strFile As String)
@@ -139,7 +128,7 @@ Public Class ViewToolsHelpTests
                                       objTimer.Dispose()
                                       If intTries = 0 OrElse frm.IsDisposed OrElse Not frm.Visible Then Exit Sub
                                       Controls(Of ComboBox)(frm).First(Function(c) c.GetType Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = strFile
-                                      Press(frm, "Open")
+                                      ProgramFixture.Press(frm, "Open")
                                       PressOpenSoon(frm, strFile, intTries - 1)
                                   End Sub
         objTimer.Start()
@@ -426,7 +415,7 @@ Public Class ViewToolsHelpTests
         Drive("DialogForm", Sub(frm)
                                 Dim lstSizes As ListBox = Controls(Of ListBox)(frm).First(Function(l) l.Items.Contains("20"))
                                 lstSizes.SelectedItem = "20"
-                                Press(frm, "OK")
+                                ProgramFixture.Press(frm, "OK")
                             End Sub)
         EditInGrid("Headers", "First Page Header", "Title", "Font")
         Assert.Equal(20.0F, m_program.Ui(Function() Activity.Headers.FirstPageHeader.Title.MyTitleFont.Size))
@@ -435,7 +424,7 @@ Public Class ViewToolsHelpTests
                                 Dim objSwatch As Control = ProgramFixture.AllControls(frm).Where(Function(c) c.GetType.Name = "SmallColorControl").ElementAt(3)
                                 CallPrivate(objSwatch, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0))
                                 CallPrivate(objSwatch, "OnClick", EventArgs.Empty)
-                                Press(frm, "OK")
+                                ProgramFixture.Press(frm, "OK")
                             End Sub)
         EditInGrid("Headers", "First Page Header", "Title", "Font Color")
         Assert.NotEqual("Black", m_program.Ui(Function() Activity.Headers.FirstPageHeader.Title.TitleColor))

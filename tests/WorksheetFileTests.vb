@@ -57,18 +57,13 @@ Public Class WorksheetFileTests
     ''' name and presses Save or Open.
     ''' </summary>
     Private Sub AnswerFileDialog(ByVal strName As String, Optional ByVal intFileType As Integer = 0)
-        SyncLock m_program.Handlers
-            m_program.Handlers("DialogForm") =
-                Sub(frm)
-                    SyncLock m_program.Handlers
-                        m_program.Handlers.Remove("DialogForm")
-                    End SyncLock
-                    Dim lstCombos = ProgramFixture.AllControls(frm).Where(Function(c) c.GetType Is GetType(ComboBox)).Cast(Of ComboBox).ToList
-                    lstCombos.First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDownList).SelectedIndex = intFileType
-                    lstCombos.First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = strName
-                    ProgramFixture.AllControls(frm).OfType(Of Button).First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
-                End Sub
-        End SyncLock
+        m_program.Drive("DialogForm",
+                        Sub(frm)
+                            Dim lstCombos = ProgramFixture.AllControls(frm).Where(Function(c) c.GetType Is GetType(ComboBox)).Cast(Of ComboBox).ToList
+                            lstCombos.First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDownList).SelectedIndex = intFileType
+                            lstCombos.First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = strName
+                            ProgramFixture.AllControls(frm).OfType(Of Button).First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
+                        End Sub)
     End Sub
 
     Private Function TabTitles() As String()

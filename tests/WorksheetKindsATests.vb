@@ -68,51 +68,36 @@ Public Class WorksheetKindsATests
         Return strPath
     End Function
 
-    Private Sub Drive(ByVal strType As String, ByVal action As Action(Of Form))
-        SyncLock m_program.Handlers
-            m_program.Handlers(strType) = Sub(frm)
-                                              SyncLock m_program.Handlers
-                                                  m_program.Handlers.Remove(strType)
-                                              End SyncLock
-                                              action(frm)
-                                          End Sub
-        End SyncLock
-    End Sub
-
-    Private Shared Sub Press(ByVal frm As Form, ByVal strText As String)
-        ProgramFixture.AllControls(frm).OfType(Of Button).First(Function(b) b.Visible AndAlso b.Enabled AndAlso b.Text.Replace("&", "") = strText).PerformClick()
-    End Sub
-
     ''' <summary>
     ''' Tools > Worksheet Wizard: the kind, then the word list strFile or the words and clues typed
     ''' into the grid (saved as strFile), then the title and Finish. Returns when the tab is there.
     ''' </summary>
     Private Sub RunWizard(ByVal strKind As String, ByVal strTitle As String, ByVal strFile As String, Optional ByVal astrWordsAndClues() As String = Nothing)
         Dim intTabs As Integer = m_program.Ui(Function() Workspace.tabWorkspace.TabPages.Count)
-        Drive("FWizard", Sub(frm)
-                             Dim objWizard As FWizard = CType(frm, FWizard)
-                             Press(frm, "Next >")
-                             objWizard.treWorksheets.SelectedNode = objWizard.treWorksheets.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text = strKind)
-                             Press(frm, "Next >")
-                             If astrWordsAndClues Is Nothing Then
-                                 objWizard.optSelectWordList.Checked = True
-                                 Press(frm, "Next >")
-                                 objWizard.lstWordListFiles.SelectedIndex = objWizard.lstWordListFiles.FindString(strFile)
-                             Else
-                                 objWizard.optCreateWordList.Checked = True
-                                 Press(frm, "Next >")
-                                 objWizard.txtWordListName.Text = strFile
-                                 For i As Integer = 0 To astrWordsAndClues.Length - 1 Step 2
-                                     Dim objRow As Xceed.Grid.DataRow = objWizard.grdWordList.DataRows.AddNew()
-                                     objRow.Cells(0).Value = astrWordsAndClues(i)
-                                     objRow.Cells(1).Value = astrWordsAndClues(i + 1)
-                                 Next
-                             End If
-                             Press(frm, "Next >")
-                             objWizard.txtWorksheetTitle.Text = strTitle
-                             Press(frm, "Next >")
-                             Press(frm, "Finish")
-                         End Sub)
+        m_program.Drive("FWizard", Sub(frm)
+                                       Dim objWizard As FWizard = CType(frm, FWizard)
+                                       ProgramFixture.Press(frm, "Next >")
+                                       objWizard.treWorksheets.SelectedNode = objWizard.treWorksheets.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text = strKind)
+                                       ProgramFixture.Press(frm, "Next >")
+                                       If astrWordsAndClues Is Nothing Then
+                                           objWizard.optSelectWordList.Checked = True
+                                           ProgramFixture.Press(frm, "Next >")
+                                           objWizard.lstWordListFiles.SelectedIndex = objWizard.lstWordListFiles.FindString(strFile)
+                                       Else
+                                           objWizard.optCreateWordList.Checked = True
+                                           ProgramFixture.Press(frm, "Next >")
+                                           objWizard.txtWordListName.Text = strFile
+                                           For i As Integer = 0 To astrWordsAndClues.Length - 1 Step 2
+                                               Dim objRow As Xceed.Grid.DataRow = objWizard.grdWordList.DataRows.AddNew()
+                                               objRow.Cells(0).Value = astrWordsAndClues(i)
+                                               objRow.Cells(1).Value = astrWordsAndClues(i + 1)
+                                           Next
+                                       End If
+                                       ProgramFixture.Press(frm, "Next >")
+                                       objWizard.txtWorksheetTitle.Text = strTitle
+                                       ProgramFixture.Press(frm, "Next >")
+                                       ProgramFixture.Press(frm, "Finish")
+                                   End Sub)
         m_program.Click("btnWizard")
         Dim dtmEnd As Date = Now.AddSeconds(30)
         Do Until m_program.Ui(Function() Workspace.tabWorkspace.TabPages.Count) > intTabs OrElse Now > dtmEnd
@@ -350,12 +335,12 @@ Public Class WorksheetKindsATests
         Try
             OpenFromTree("Alphabet Soup")
             PickWordList("Weather")
-            Drive("FBadWordOptions", Sub(frm)
-                                         Dim objOptions As FBadWordOptions = CType(frm, FBadWordOptions)
-                                         objOptions.cboBadWords.Text = "rainbow"
-                                         CallPrivate(objOptions, "cboBadWords_KeyUp", objOptions.cboBadWords, New KeyEventArgs(Keys.Enter))
-                                         objOptions.btnOk.PerformClick()
-                                     End Sub)
+            m_program.Drive("FBadWordOptions", Sub(frm)
+                                                   Dim objOptions As FBadWordOptions = CType(frm, FBadWordOptions)
+                                                   objOptions.cboBadWords.Text = "rainbow"
+                                                   CallPrivate(objOptions, "cboBadWords_KeyUp", objOptions.cboBadWords, New KeyEventArgs(Keys.Enter))
+                                                   objOptions.btnOk.PerformClick()
+                                               End Sub)
             m_program.Ui(Sub()
                              Dim objGrid As PropertyGrid = Workspace.ActiveActivity.GetPropertyGrid
                              Dim objItem As GridItem = objGrid.SelectedGridItem

@@ -49,49 +49,34 @@ Public Class WorksheetKindsCTests
         Return obj.GetType.GetMethod(strMethod, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(obj, arrArguments)
     End Function
 
-    Private Sub Drive(ByVal strType As String, ByVal action As Action(Of Form))
-        SyncLock m_program.Handlers
-            m_program.Handlers(strType) = Sub(frm)
-                                              SyncLock m_program.Handlers
-                                                  m_program.Handlers.Remove(strType)
-                                              End SyncLock
-                                              action(frm)
-                                          End Sub
-        End SyncLock
-    End Sub
-
-    Private Shared Sub Press(ByVal frm As Form, ByVal strText As String)
-        ProgramFixture.AllControls(frm).OfType(Of Button).First(Function(b) b.Visible AndAlso b.Enabled AndAlso b.Text.Replace("&", "") = strText).PerformClick()
-    End Sub
-
     ''' <summary>
     ''' Tools > Worksheet Wizard: the kind, then the file (strFile) or the sentences typed into the
     ''' grid (astrSentences), then the title and Finish.
     ''' </summary>
     Private Sub RunWizard(ByVal strKind As String, ByVal strTitle As String, ByVal strFile As String, Optional ByVal astrSentences() As String = Nothing)
-        Drive("FWizard", Sub(frm)
-                             Dim objWizard As FWizard = CType(frm, FWizard)
-                             Press(frm, "Next >")
-                             objWizard.treWorksheets.SelectedNode = objWizard.treWorksheets.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text = strKind)
-                             Press(frm, "Next >")
-                             If astrSentences IsNot Nothing Then
-                                 objWizard.optCreateSentence.Checked = True
-                                 Press(frm, "Next >")
-                                 objWizard.txtSentenceCollectionName.Text = strTitle
-                                 For Each strSentence As String In astrSentences
-                                     objWizard.grdSentenceCreate.DataRows.AddNew().Cells(0).Value = strSentence
-                                 Next
-                                 Press(frm, "Next >")
-                             ElseIf strFile IsNot Nothing Then
-                                 objWizard.optSelectText.Checked = True
-                                 Press(frm, "Next >")
-                                 objWizard.lstTextSelections.SelectedIndex = objWizard.lstTextSelections.FindString(strFile)
-                                 Press(frm, "Next >")
-                             End If
-                             objWizard.txtWorksheetTitle.Text = strTitle
-                             Press(frm, "Next >")
-                             Press(frm, "Finish")
-                         End Sub)
+        m_program.Drive("FWizard", Sub(frm)
+                                       Dim objWizard As FWizard = CType(frm, FWizard)
+                                       ProgramFixture.Press(frm, "Next >")
+                                       objWizard.treWorksheets.SelectedNode = objWizard.treWorksheets.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text = strKind)
+                                       ProgramFixture.Press(frm, "Next >")
+                                       If astrSentences IsNot Nothing Then
+                                           objWizard.optCreateSentence.Checked = True
+                                           ProgramFixture.Press(frm, "Next >")
+                                           objWizard.txtSentenceCollectionName.Text = strTitle
+                                           For Each strSentence As String In astrSentences
+                                               objWizard.grdSentenceCreate.DataRows.AddNew().Cells(0).Value = strSentence
+                                           Next
+                                           ProgramFixture.Press(frm, "Next >")
+                                       ElseIf strFile IsNot Nothing Then
+                                           objWizard.optSelectText.Checked = True
+                                           ProgramFixture.Press(frm, "Next >")
+                                           objWizard.lstTextSelections.SelectedIndex = objWizard.lstTextSelections.FindString(strFile)
+                                           ProgramFixture.Press(frm, "Next >")
+                                       End If
+                                       objWizard.txtWorksheetTitle.Text = strTitle
+                                       ProgramFixture.Press(frm, "Next >")
+                                       ProgramFixture.Press(frm, "Finish")
+                                   End Sub)
         m_program.Click("btnWizard")
     End Sub
 
@@ -149,10 +134,10 @@ Public Class WorksheetKindsCTests
         Dim strText As String = File.ReadAllText(DataFile(Workspace.AppSettings.TextFilesFolder, "How Bees"))
         Assert.Equal(Words(strText), PageText(objCloze.ModifiedTextPages))
 
-        Drive("FClozeEditor", Sub(frm)
-                                  CType(frm, FClozeEditor).cboIncrement.SelectedItem = "10"
-                                  CType(frm, FClozeEditor).btnOK.PerformClick()
-                              End Sub)
+        m_program.Drive("FClozeEditor", Sub(frm)
+                                            CType(frm, FClozeEditor).cboIncrement.SelectedItem = "10"
+                                            CType(frm, FClozeEditor).btnOK.PerformClick()
+                                        End Sub)
         PressEllipsis("General", "Cloze Editor")
         ' Every tenth word is a numbered blank on the sheet and the numbered word in the key, and
         ' the cut words make up the word bank.
@@ -199,12 +184,12 @@ Public Class WorksheetKindsCTests
         Dim strWord As String = Activity(Of CCryptogramActivity).ModifiedTextBlock.Text.Split(" "c)(0).ToLower
         m_program.Messages.Clear()
         Try
-            Drive("FBadWordOptions", Sub(frm)
-                                         Dim objOptions As FBadWordOptions = CType(frm, FBadWordOptions)
-                                         objOptions.cboBadWords.Text = strWord
-                                         CallPrivate(objOptions, "cboBadWords_KeyUp", objOptions.cboBadWords, New KeyEventArgs(Keys.Enter))
-                                         objOptions.btnOk.PerformClick()
-                                     End Sub)
+            m_program.Drive("FBadWordOptions", Sub(frm)
+                                                   Dim objOptions As FBadWordOptions = CType(frm, FBadWordOptions)
+                                                   objOptions.cboBadWords.Text = strWord
+                                                   CallPrivate(objOptions, "cboBadWords_KeyUp", objOptions.cboBadWords, New KeyEventArgs(Keys.Enter))
+                                                   objOptions.btnOk.PerformClick()
+                                               End Sub)
             PressEllipsis("Bad Word Checker", "Bad Word List")
             Assert.Contains(m_program.Messages, Function(m) m.Contains("bad word found in activity"))
             Assert.Empty(m_program.TakeErrors())
@@ -296,12 +281,12 @@ Public Class WorksheetKindsCTests
         Dim objSettings As CAppSettings = Workspace.AppSettings
         Dim astrKept() As String = {objSettings.Alphabet, objSettings.AlphabetName, objSettings.LangScript, objSettings.LangScriptName}
         Try
-            Drive("FOptions", Sub(frm)
-                                  Dim objOptions As FOptions = CType(frm, FOptions)
-                                  objOptions.cboAlphabet.SelectedItem = "Danish"
-                                  objOptions.cboScript.SelectedItem = "Danish"
-                                  objOptions.btnOK.PerformClick()
-                              End Sub)
+            m_program.Drive("FOptions", Sub(frm)
+                                            Dim objOptions As FOptions = CType(frm, FOptions)
+                                            objOptions.cboAlphabet.SelectedItem = "Danish"
+                                            objOptions.cboScript.SelectedItem = "Danish"
+                                            objOptions.btnOK.PerformClick()
+                                        End Sub)
             m_program.Click("btnOptions")
             Dim strAlphabet As String = objSettings.Alphabet.ToUpper
             Assert.EndsWith("ÆØÅ", strAlphabet)
@@ -381,13 +366,13 @@ Public Class WorksheetKindsCTests
         Dim intTabs As Integer = m_program.Ui(Function() Workspace.tabWorkspace.TabPages.Count)
         m_program.Messages.Clear()
         Dim blnStillOpen As Boolean
-        Drive("FWizard", Sub(frm)
-                             m_program.Answer = "No"
-                             Press(frm, "Cancel")
-                             blnStillOpen = frm.Visible
-                             m_program.Answer = "Yes"
-                             Press(frm, "Cancel")
-                         End Sub)
+        m_program.Drive("FWizard", Sub(frm)
+                                       m_program.Answer = "No"
+                                       ProgramFixture.Press(frm, "Cancel")
+                                       blnStillOpen = frm.Visible
+                                       m_program.Answer = "Yes"
+                                       ProgramFixture.Press(frm, "Cancel")
+                                   End Sub)
         Try
             m_program.Click("btnWizard")
         Finally

@@ -107,7 +107,9 @@ Public Class CTextActivity
                 Exit Sub
             End Try
             Dim strVocabularyWords As String = srmReader.ReadToEnd()
-            TextBlock.Text = strVocabularyWords
+            ' Line ends become CR LF, where the text worksheets break their lines, so a text with LF
+            ' alone (as Mono's text boxes save it) lays out the same.
+            TextBlock.Text = System.Text.RegularExpressions.Regex.Replace(strVocabularyWords, "\r?\n", vbCrLf)
             srmReader.Close()
             Call Generate()
         Catch ex As Exception

@@ -14,7 +14,7 @@ Imports PropGridX
 Public Class CWordBankPropertiesA
     Inherits CWordBankPropertiesBase
 
-    Private _wordBankWordOrder As String = "Alphabetical"
+    Private _wordBankWordOrder As String = "Random"
     Private _wordBankNumbered As String = "No"
 
     <PropGridX.DisplayName("Word Order"), PropertyOrder(5), TypeConverter(GetType(OrderConverter)), _

@@ -185,6 +185,16 @@ Public Class FTextEditor
 ByVal ppea As System.Drawing.Printing.PrintPageEventArgs)
         Try
             Dim g As Graphics = ppea.Graphics
+            ' Mono's printer graphics place text in points but lines in hundredths of an inch, so
+            ' there the page is drawn as a picture at three times the size, as the worksheets
+            ' print, and the picture is printed.
+            Dim objSheet As Bitmap = Nothing
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                objSheet = New Bitmap(ppea.PageBounds.Width * 3, ppea.PageBounds.Height * 3)
+                g = Graphics.FromImage(objSheet)
+                g.Clear(Color.White)
+                g.ScaleTransform(3, 3)
+            End If
             Dim fnt As Font = txtText.Font
             Dim fHeight As Single = fnt.GetHeight(g)
             Dim sfmt As New StringFormat
@@ -233,6 +243,12 @@ ByVal ppea As System.Drawing.Printing.PrintPageEventArgs)
                 sfmt, nChars, nLines2)
             End If
 
+            If objSheet IsNot Nothing Then
+                g.Dispose()
+                ppea.Graphics.DrawImage(objSheet, 0, 0, ppea.PageBounds.Width, ppea.PageBounds.Height)
+                objSheet.Dispose()
+            End If
+
             ' Truncate the printed portion of the text, and test for 
             ' additional pages of text. 
             strPrintText = strPrintText.Substring(nChars)
@@ -261,6 +277,9 @@ ByVal ppea As System.Drawing.Printing.PrintPageEventArgs)
             ' The Selection option is only offered when some text is selected.
             prndlg.AllowSelection = txtText.SelectionLength > 0
 
+            ' Mono's print dialog and preview keep the controller they give the shared document (the
+            ' preview's own, or the one before wrapped in a status window), so each starts it anew.
+            prndoc.PrintController = New StandardPrintController
             If prndlg.ShowDialog() = DialogResult.OK Then
                 prndoc.DocumentName = Text
 
@@ -295,6 +314,7 @@ ByVal ppea As System.Drawing.Printing.PrintPageEventArgs)
     Private Sub PrintPreview()
         Try
             prndoc.DocumentName = Text
+            prndoc.PrintController = New StandardPrintController
             strPrintText = txtText.Text
             iStartPage = 1
             iNumpages = prndlg.PrinterSettings.MaximumPage

@@ -1583,6 +1583,9 @@ FUNCTION_ERROR:
 
             ' The Jet 4.0 OLE DB provider is only available to 32-bit processes, so this
             ' conversion needs the application to run as 32-bit.
+            ' Mono has no OLE DB: its OleDbConnection throws from its constructor and again from
+            ' its finalizer, which ends the program, so on Mono none is made.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then Throw New PlatformNotSupportedException("OleDb is not implemented.")
             Dim strConnectString As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDatabasePath
             Dim objDataAdapter As New System.Data.OleDb.OleDbDataAdapter
             Dim objConnection As New System.Data.OleDb.OleDbConnection

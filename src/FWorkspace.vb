@@ -2296,7 +2296,11 @@ Friend Class FWorkspace
                         .PageDraw(.Pages(.CurrentPage), objImageGraphics, 0, 0, 1.0F, False)
                         objPage = .Pages(.CurrentPage)
                     End With
-                    objImageBitmap.Save(strFile, objImageFormat(intSelect))
+                    ' Saved through a stream: GDI+ is handed no path, which on Mono it would take
+                    ' without the runtime's path mapping.
+                    Using objStream As New IO.FileStream(strFile, IO.FileMode.Create)
+                        objImageBitmap.Save(objStream, objImageFormat(intSelect))
+                    End Using
                     objImageGraphics.Dispose()
                     objImageGraphics = Nothing
                     objImageBitmap.Dispose()

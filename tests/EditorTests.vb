@@ -162,6 +162,55 @@ Public Class EditorTests
         m_program.Ui(Sub() Application.DoEvents())
     End Sub
 
+    ''' <summary>
+    ''' Runs act, which opens Print Preview, and gives the first page the preview holds once it has
+    ''' drawn (Nothing when it holds none), read from Mono's preview control.
+    ''' </summary>
+    Private Function PreviewPage(ByVal act As Action) As Bitmap
+        Dim objPage As Bitmap = Nothing
+        Dim blnShown As Boolean = False
+        m_program.Drive("PrintPreviewDialog", Sub(f)
+                                                  Dim objTimer As New Windows.Forms.Timer With {.Interval = 1000}
+                                                  AddHandler objTimer.Tick, Sub()
+                                                                                objTimer.Dispose()
+                                                                                Dim objControl As PrintPreviewControl = CType(f, PrintPreviewDialog).PrintPreviewControl
+                                                                                Dim aobjPages() As Drawing.Printing.PreviewPageInfo = CType(GetType(PrintPreviewControl).GetField("page_infos", Flags).GetValue(objControl), Drawing.Printing.PreviewPageInfo())
+                                                                                If aobjPages IsNot Nothing AndAlso aobjPages.Length > 0 Then objPage = New Bitmap(aobjPages(0).Image)
+                                                                                blnShown = True
+                                                                                f.Close()
+                                                                            End Sub
+                                                  objTimer.Start()
+                                              End Sub)
+        act()
+        Dim dtmEnd As Date = Now.AddSeconds(20)
+        Do Until blnShown OrElse Now > dtmEnd
+            Thread.Sleep(100)
+        Loop
+        Assert.True(blnShown, "Print Preview did not show")
+        Return objPage
+    End Function
+
+    ''' <summary>Runs act, which prints, and gives the one PDF it writes.</summary>
+    Private Shared Function PrintedPdf(ByVal act As Action) As String
+        Dim lstBefore As List(Of String) = PrintTests.PdfFiles()
+        act()
+        Return Assert.Single(PrintTests.WaitForPdfs(lstBefore, 1))
+    End Function
+
+    ''' <summary>
+    ''' The PDF holds the text of the preview's page in the place the preview shows it, give or take
+    ''' three hundredths of an inch.
+    ''' </summary>
+    Private Shared Sub AssertPrintedAsPreviewed(ByVal strPdf As String, ByVal objPreview As Bitmap)
+        Assert.NotNull(objPreview)
+        Dim rctPreview As Rectangle = PrintTests.BlackArea(objPreview)
+        Dim rctPrinted As Rectangle = PrintTests.BlackArea(PrintTests.PdfPageImage(strPdf))
+        Assert.False(rctPreview.IsEmpty)
+        For Each intDistance As Integer In {rctPrinted.Left - rctPreview.Left, rctPrinted.Top - rctPreview.Top, rctPrinted.Right - rctPreview.Right, rctPrinted.Bottom - rctPreview.Bottom}
+            Assert.InRange(intDistance, -3, 3)
+        Next
+    End Sub
+
     Private Function Cells(ByVal grid As Xceed.Grid.GridControl) As String
         Return m_program.Ui(Function() String.Join("; ", grid.DataRows.Cast(Of Xceed.Grid.DataRow).Select(Function(r) String.Join("|", Enumerable.Range(0, r.Cells.Count).Select(Function(c) Convert.ToString(r.Cells(c).Value))))))
     End Function
@@ -336,17 +385,8 @@ Public Class EditorTests
         m_program.Ui(Sub() View(frm.grdWordList).EndEdit())
         Assert.Equal("a a tall a tall yellow flower", m_program.Ui(Function() frm.grdWordList.DataRows(0).Cells(3).Value))
 
-        Dim blnPreviewed As Boolean = False
-        m_program.Handlers("PrintPreviewDialog") = Sub(f)
-                                                       m_program.Handlers.Remove("PrintPreviewDialog")
-                                                       blnPreviewed = True
-                                                       f.Close()
-                                                   End Sub
-        Press(frm, "btnPrintPreview")
-        Thread.Sleep(2000)
-        Assert.True(blnPreviewed)
-        Press(frm, "btnPrint")
-        Thread.Sleep(1000)
+        Dim objPreview As Bitmap = PreviewPage(Sub() Press(frm, "btnPrintPreview"))
+        AssertPrintedAsPreviewed(PrintedPdf(Sub() Press(frm, "btnPrint")), objPreview)
         CloseEditor(frm)
         Assert.Empty(m_program.TakeErrors())
     End Sub
@@ -455,6 +495,43 @@ Public Class EditorTests
         TypeRow(frm, frm.grdWordList, "still", "1", "", "")
         Assert.Equal("still|1||", Cells(frm.grdWordList))
         CloseEditor(frm)
+    End Sub
+
+    ''' <summary>
+    ''' The program itself, started as a user starts it, keeps running after Convert Legacy Database
+    ''' has reported that it cannot read the database: the editor is closed and worksheets are made.
+    ''' (An exception on the finalizer thread ends the program; this test host goes on after one.)
+    ''' The menus are clicked at their places in the editor's window, the tree in the main window's.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertLegacyDatabaseLeavesTheProgramRunning()
+        Dim strHome As String = Folder("program")
+        Dim strDatabase As String = Path.Combine(strHome, "Old.mdb")
+        File.WriteAllBytes(strDatabase, New Byte(511) {})
+        Dim strShown As String = ProgramFixture.Shell("xdotool search --onlyvisible --name ' Evaluation$'")
+        Dim objProgram As Process = ProgramFixture.StartProgram(Nothing, strHome)
+        Try
+            Dim strMain As String = "$(for w in $(xdotool search --onlyvisible --name ' Evaluation$'); do grep -qx $w <<< '" & strShown & "' || echo $w; done | head -1)"
+            Dim strEditor As String = "$(xdotool search --onlyvisible --name '^Word List Editor' | head -1)"
+            Dim visible As Func(Of String, Boolean) = Function(strName) ProgramFixture.Shell("xdotool search --onlyvisible --name '" & strName & "'") <> ""
+            Assert.True(ProgramFixture.RepeatUntil("w=" & strMain & "; xdotool windowfocus $w sleep 0.5 key alt+t sleep 0.7 key e sleep 0.7 key w", Function() visible("^Word List Editor")))
+            Assert.True(ProgramFixture.RepeatUntil("w=" & strEditor & "; xdotool mousemove --window $w 129 12 click 1 sleep 1 mousemove --window $w 243 140 click 1", Function() visible("^Open$")))
+            Assert.True(ProgramFixture.RepeatUntil("w=$(xdotool search --onlyvisible --name '^Open$' | head -1); xdotool windowfocus $w sleep 0.3 type '" & strDatabase & "'; xdotool key Return",
+                                                   Function() visible("^Browse For Folder$")))
+            Assert.True(ProgramFixture.RepeatUntil("w=$(xdotool search --onlyvisible --name '^Browse For Folder$' | head -1); xdotool windowfocus $w sleep 0.3 key Return",
+                                                   Function() Not visible("^Browse For Folder$") AndAlso visible("^OK$")))
+            Assert.True(ProgramFixture.RepeatUntil("w=$(xdotool search --onlyvisible --name '^OK$' | tail -1); xdotool mousemove --window $w 10 10 click 1", Function() Not visible("^OK$")))
+            ' File > Exit in the editor, then three Word Search worksheets from the Worksheets tree.
+            Assert.True(ProgramFixture.RepeatUntil("w=" & strEditor & "; xdotool mousemove --window $w 29 12 click 1 sleep 1 mousemove --window $w 61 190 click 1", Function() Not visible("^Word List Editor")))
+            For intSheet As Integer = 1 To 3
+                ProgramFixture.Shell("xdotool mousemove --window " & strMain & " 97 492 click --repeat 2 --delay 120 1")
+                Thread.Sleep(3000)
+            Next
+            Assert.False(objProgram.HasExited)
+            Assert.True(visible("^Word Search 3$"))
+        Finally
+            If Not objProgram.HasExited Then objProgram.Kill()
+        End Try
     End Sub
 
     ''' <summary>The shipped dictionaries, which the editors read beside the program.</summary>
@@ -569,15 +646,8 @@ Public Class EditorTests
             Thread.Sleep(800)
         Next
         Assert.Equal("The sun rises in the east.; Rain falls from the clouds.; The sun rises in the east.; Rain falls from the clouds.", Cells(grid))
-        Dim blnPreviewed As Boolean = False
-        m_program.Handlers("PrintPreviewDialog") = Sub(f)
-                                                       m_program.Handlers.Remove("PrintPreviewDialog")
-                                                       blnPreviewed = True
-                                                       f.Close()
-                                                   End Sub
-        Press(frm, "btnPrintPreview")
-        Thread.Sleep(1500)
-        Assert.True(blnPreviewed)
+        Dim objPreview As Bitmap = PreviewPage(Sub() Press(frm, "btnPrintPreview"))
+        AssertPrintedAsPreviewed(PrintedPdf(Sub() Press(frm, "btnPrint")), objPreview)
         m_program.Answer = "OK"
         m_program.Messages.Clear()
         AnswerDialog(Path.Combine(strFolder, "notes" & strExtension))
@@ -599,7 +669,7 @@ Public Class EditorTests
     End Sub
 
     <Fact>
-    Public Sub TextEditorSavesOpensEditsAndPreviewsAText()
+    Public Sub TextEditorSavesOpensEditsPrintsAndPreviewsAText()
         Dim strFolder As String = Folder("text")
         m_program.Ui(Sub() MStart.Workspace.AppSettings.TextFilesFolder = strFolder)
         Dim objPanel As UActivityUIT = CType(OpenWorksheet("Punctuation"), CTextActivity).Display
@@ -632,15 +702,10 @@ Public Class EditorTests
                      End Sub)
         Assert.Equal("make honey. They live in hives.Bees ", File.ReadAllText(strFile))
 
-        Dim blnPreviewed As Boolean = False
-        m_program.Handlers("PrintPreviewDialog") = Sub(f)
-                                                       m_program.Handlers.Remove("PrintPreviewDialog")
-                                                       blnPreviewed = True
-                                                       f.Close()
-                                                   End Sub
-        Later(Sub() frm.mnuFilePrintPreview.PerformClick())
-        Thread.Sleep(1500)
-        Assert.True(blnPreviewed)
+        ' File > Print with OK in the print dialog, then Print Preview.
+        m_program.Drive("DialogForm", Sub(f) ProgramFixture.Press(f, "OK"))
+        Dim strPdf As String = PrintedPdf(Sub() Later(Sub() frm.mnuFilePrint.PerformClick()))
+        AssertPrintedAsPreviewed(strPdf, PreviewPage(Sub() Later(Sub() frm.mnuFilePrintPreview.PerformClick())))
         CloseEditor(frm)
         Assert.Empty(m_program.TakeErrors())
     End Sub

@@ -151,7 +151,7 @@ Public Class PrintTests
         Return ProgramFixture.AllControls(frm).OfType(Of T)()
     End Function
 
-    Private Shared Function PdfFiles() As List(Of String)
+    Friend Shared Function PdfFiles() As List(Of String)
         Dim strUser As String = File.ReadAllLines("/etc/passwd").First(Function(l) l.StartsWith(Environment.UserName & ":"))
         Dim strFolder As String = Path.Combine(strUser.Split(":"c)(5), "PDF")
         If Not Directory.Exists(strFolder) Then Return New List(Of String)
@@ -159,7 +159,7 @@ Public Class PrintTests
     End Function
 
     ''' <summary>The PDFs written since lstBefore, once intCount of them are complete (60 s at most).</summary>
-    Private Shared Function WaitForPdfs(ByVal lstBefore As List(Of String), ByVal intCount As Integer) As List(Of String)
+    Friend Shared Function WaitForPdfs(ByVal lstBefore As List(Of String), ByVal intCount As Integer) As List(Of String)
         Dim dtmEnd As Date = Now.AddSeconds(60)
         Dim lstNew As List(Of String)
         Do
@@ -167,6 +167,31 @@ Public Class PrintTests
             lstNew = PdfFiles().Except(lstBefore).Where(Function(f) File.ReadAllText(f).TrimEnd.EndsWith("%%EOF")).ToList
         Loop Until lstNew.Count >= intCount OrElse Now > dtmEnd
         Return lstNew
+    End Function
+
+    ''' <summary>The first page of the PDF as ghostscript draws it at 100 dots an inch, a dot for each printing unit.</summary>
+    Friend Shared Function PdfPageImage(ByVal strFile As String) As Bitmap
+        Dim strImage As String = Path.GetTempFileName
+        Using objGhostscript As Process = Process.Start(New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -dLastPage=1 -sDEVICE=pnggray -r100 -o """ & strImage & """ """ & strFile & """") With {.UseShellExecute = False})
+            objGhostscript.WaitForExit()
+        End Using
+        Dim objImage As New Bitmap(New MemoryStream(File.ReadAllBytes(strImage)))
+        File.Delete(strImage)
+        Return objImage
+    End Function
+
+    ''' <summary>The smallest rectangle that holds the page's black (its text; lines are grey), empty when there is none.</summary>
+    Friend Shared Function BlackArea(ByVal objPage As Bitmap) As Rectangle
+        Dim intLeft As Integer = Integer.MaxValue, intTop As Integer = Integer.MaxValue, intRight As Integer = -1, intBottom As Integer = -1
+        For y As Integer = 0 To objPage.Height - 1
+            For x As Integer = 0 To objPage.Width - 1
+                Dim objPixel As Color = objPage.GetPixel(x, y)
+                If objPixel.A < 128 OrElse objPixel.R > 90 Then Continue For
+                intLeft = Math.Min(intLeft, x) : intRight = Math.Max(intRight, x)
+                intTop = Math.Min(intTop, y) : intBottom = Math.Max(intBottom, y)
+            Next
+        Next
+        Return If(intRight < 0, Rectangle.Empty, Rectangle.FromLTRB(intLeft, intTop, intRight + 1, intBottom + 1))
     End Function
 
     Private Shared Function PdfPageCount(ByVal strFile As String) As Integer

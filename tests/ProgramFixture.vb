@@ -94,6 +94,46 @@ Public Class ProgramFixture
         AllControls(frm).OfType(Of Button).First(Function(b) b.Visible AndAlso b.Enabled AndAlso b.Text.Replace("&", "") = strText).PerformClick()
     End Sub
 
+    ''' <summary>Runs a shell command line and returns what it printed.</summary>
+    Public Shared Function Shell(ByVal strCommand As String) As String
+        Dim objStart As New ProcessStartInfo("bash") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True}
+        Using objShell As Process = Process.Start(objStart)
+            objShell.StandardInput.Write(strCommand)
+            objShell.StandardInput.Close()
+            Dim strOutput As String = objShell.StandardOutput.ReadToEnd
+            objShell.WaitForExit()
+            Return strOutput
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Starts the program itself (with strFile on its command line, if any) in a new home folder,
+    ''' and gets past its start as a user does: Continue on the evaluation window, then the purchase
+    ''' reminder's "later" picture (the right-hand one of its two 112 x 31 pictures).
+    ''' </summary>
+    Public Shared Function StartProgram(ByVal strFile As String, ByVal strHome As String) As Process
+        Dim objStart As New ProcessStartInfo("mono", """" & Path.Combine(AppContext.BaseDirectory, "ZallaLorVocabularyWF3.exe") & """" & If(strFile Is Nothing, "", " """ & strFile & """")) With {.UseShellExecute = False}
+        objStart.EnvironmentVariables("HOME") = strHome
+        objStart.EnvironmentVariables("XDG_CONFIG_HOME") = Path.Combine(strHome, ".config")
+        Dim objProgram As Process = Process.Start(objStart)
+        Dim blnReminderShown As Func(Of Boolean) = Function() Shell("xdotool search --onlyvisible --name '^FBuyNow$'") <> ""
+        RepeatUntil("w=$(xdotool search --onlyvisible --name '^FEvaluation$' | head -1); [ -n ""$w"" ] && { xdotool windowfocus $w; xdotool key alt+c; }", blnReminderShown)
+        RepeatUntil("w=$(xdotool search --onlyvisible --name '^FBuyNow$' | head -1); " &
+                    "set -- $(xwininfo -tree -id $w | grep ' 112x31+' | sed -E 's/.* \+([0-9]+)\+([0-9]+) *$/\1 \2/' | sort -n | tail -1); " &
+                    "xdotool mousemove $(($1 + 56)) $(($2 + 15)) click 1", Function() Not blnReminderShown())
+        Return objProgram
+    End Function
+
+    ''' <summary>Waits up to a minute for the check, doing the user's action every two seconds.</summary>
+    Public Shared Function RepeatUntil(ByVal strAction As String, ByVal check As Func(Of Boolean)) As Boolean
+        Dim dtmEnd As Date = Now.AddSeconds(60)
+        Do Until check() OrElse Now > dtmEnd
+            Shell(strAction)
+            Threading.Thread.Sleep(2000)
+        Loop
+        Return check()
+    End Function
+
     ''' <summary>The errors the program has reported since the last call, which clears them.</summary>
     Public Function TakeErrors() As List(Of String)
         SyncLock m_errors.Lines

@@ -205,7 +205,7 @@ Public Class WorksheetFileTests
                                                 Return Workspace.tabWorkspace.PointToScreen(New Point(rctTab.Right - 10, rctTab.Top + rctTab.Height \ 2))
                                             End Function)
         Dim intTabs As Integer = TabTitles.Length
-        Shell("xdotool mousemove " & ptClose.X & " " & ptClose.Y & " click 1")
+        ProgramFixture.Shell("xdotool mousemove " & ptClose.X & " " & ptClose.Y & " click 1")
         Dim dtmEnd As Date = Now.AddSeconds(20)
         Do While TabTitles.Length = intTabs AndAlso Now < dtmEnd
             Threading.Thread.Sleep(200)
@@ -298,45 +298,31 @@ Public Class WorksheetFileTests
         End Try
     End Sub
 
-    ''' <summary>Runs a shell command line and returns what it printed.</summary>
-    Private Shared Function Shell(ByVal strCommand As String) As String
-        Dim objStart As New ProcessStartInfo("bash") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True}
-        Using objShell As Process = Process.Start(objStart)
-            objShell.StandardInput.Write(strCommand)
-            objShell.StandardInput.Close()
-            Dim strOutput As String = objShell.StandardOutput.ReadToEnd
-            objShell.WaitForExit()
-            Return strOutput
-        End Using
-    End Function
-
     ''' <summary>
-    ''' Starts the program itself with strFile on its command line, in a new home folder, and gets
-    ''' past its start as a user does: Continue on the evaluation window, then the purchase
-    ''' reminder's "later" picture (the right-hand one of its two 112 x 31 pictures).
+    ''' After Save As into the Worksheets folder, Export Page As with a name typed alone writes the
+    ''' picture into that folder, where the dialog was.
     ''' </summary>
-    Private Shared Function StartProgram(ByVal strFile As String, ByVal strHome As String) As Process
-        Dim objStart As New ProcessStartInfo("mono", """" & Path.Combine(AppContext.BaseDirectory, "ZallaLorVocabularyWF3.exe") & """ """ & strFile & """") With {.UseShellExecute = False}
-        objStart.EnvironmentVariables("HOME") = strHome
-        objStart.EnvironmentVariables("XDG_CONFIG_HOME") = Path.Combine(strHome, ".config")
-        Dim objProgram As Process = Process.Start(objStart)
-        Dim blnReminderShown As Func(Of Boolean) = Function() Shell("xdotool search --onlyvisible --name '^FBuyNow$'") <> ""
-        RepeatUntil("w=$(xdotool search --onlyvisible --name '^FEvaluation$' | head -1); [ -n ""$w"" ] && { xdotool windowfocus $w; xdotool key alt+c; }", blnReminderShown)
-        RepeatUntil("w=$(xdotool search --onlyvisible --name '^FBuyNow$' | head -1); " &
-                    "set -- $(xwininfo -tree -id $w | grep ' 112x31+' | sed -E 's/.* \+([0-9]+)\+([0-9]+) *$/\1 \2/' | sort -n | tail -1); " &
-                    "xdotool mousemove $(($1 + 56)) $(($2 + 15)) click 1", Function() Not blnReminderShown())
-        Return objProgram
-    End Function
-
-    ''' <summary>Waits up to a minute for the check, doing the user's action every two seconds.</summary>
-    Private Shared Function RepeatUntil(ByVal strAction As String, ByVal check As Func(Of Boolean)) As Boolean
-        Dim dtmEnd As Date = Now.AddSeconds(60)
-        Do Until check() OrElse Now > dtmEnd
-            Shell(strAction)
-            Threading.Thread.Sleep(2000)
-        Loop
-        Return check()
-    End Function
+    <Fact>
+    Public Sub ExportPageAfterSaveAsWritesANameTypedAlone()
+        NewWorksheet("Word Search")
+        Dim strFolder As String = Workspace.AppSettings.WorksheetsFolder
+        Try
+            AnswerFileDialog("Exported Sheet")
+            m_program.Click("btnSaveAs")
+            AnswerFileDialog("page", 3)
+            m_program.Click("btnExport")
+            Assert.Empty(m_program.TakeErrors())
+            Using objImage As Image = Image.FromStream(New MemoryStream(File.ReadAllBytes(Path.Combine(strFolder, "page.png"))))
+                Assert.Equal(Imaging.ImageFormat.Png.Guid, objImage.RawFormat.Guid)
+            End Using
+        Finally
+            File.Delete(Path.Combine(strFolder, "page.png"))
+            File.Delete(Path.Combine(strFolder, "Exported Sheet.vws"))
+            m_program.Answer = "No"
+            m_program.Click("btnClose")
+            m_program.Answer = "OK"
+        End Try
+    End Sub
 
     ''' <summary>
     ''' The program started with a worksheet on its command line opens it: closing it with
@@ -356,12 +342,12 @@ Public Class WorksheetFileTests
                          End Sub)
             m_program.Answer = "No"
             m_program.Click("btnClose")
-            Dim strShown As String = Shell("xdotool search --onlyvisible --name ' Evaluation$'")
-            objProgram = StartProgram(strFile, strHome)
+            Dim strShown As String = ProgramFixture.Shell("xdotool search --onlyvisible --name ' Evaluation$'")
+            objProgram = ProgramFixture.StartProgram(strFile, strHome)
             Dim strDefaults As Func(Of String) = Function() Directory.GetFiles(strHome, "lined.xml", SearchOption.AllDirectories).FirstOrDefault
             ' File > Close clicked in the new program's main window (the one not shown before it started),
             ' raised over the test's own. (Keys typed into the second program are sometimes lost under Xvfb.)
-            Assert.True(RepeatUntil("for w in $(xdotool search --onlyvisible --name ' Evaluation$'); do grep -qx $w <<< '" & strShown &
+            Assert.True(ProgramFixture.RepeatUntil("for w in $(xdotool search --onlyvisible --name ' Evaluation$'); do grep -qx $w <<< '" & strShown &
                                     "' || { xdotool windowraise $w mousemove --window $w 28 12 click 1 sleep 0.8 mousemove --window $w 67 58 click 1; }; done", Function() strDefaults() IsNot Nothing))
             Threading.Thread.Sleep(1000)
             Assert.Contains("<Value>Title from the command line</Value>", File.ReadAllText(strDefaults()))
@@ -393,9 +379,9 @@ Public Class WorksheetFileTests
             Assert.Matches("<DataKey>.+</DataKey>", strWorksheet)
             File.WriteAllText(strFile, RegularExpressions.Regex.Replace(strWorksheet, "<Version>.*</Version>", ""), Encoding.Unicode)
 
-            objProgram = StartProgram(strFile, strHome)
+            objProgram = ProgramFixture.StartProgram(strFile, strHome)
             ' The message box's OK button, clicked.
-            Assert.True(RepeatUntil("w=$(xdotool search --onlyvisible --name '^OK$' | tail -1); [ -n ""$w"" ] && xdotool mousemove --window $w 10 10 click 1",
+            Assert.True(ProgramFixture.RepeatUntil("w=$(xdotool search --onlyvisible --name '^OK$' | tail -1); [ -n ""$w"" ] && xdotool mousemove --window $w 10 10 click 1",
                                     Function() objProgram.HasExited))
             Assert.Empty(Directory.GetFiles(strHome, "lined.xml", SearchOption.AllDirectories))
         Finally

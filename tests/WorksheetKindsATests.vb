@@ -206,6 +206,20 @@ Public Class WorksheetKindsATests
         Assert.Empty(m_program.TakeErrors())
     End Sub
 
+    ''' <summary>A new Alphabetical Order sheet's word bank does not list the words in the order asked for.</summary>
+    <Fact>
+    Public Sub NewAlphabeticalOrderSheetKeepsItsWordBankOutOfOrder()
+        OpenFromTree("Alphabetical Order")
+        PickWordList("Weather")
+        Dim objOrder As CAlphabeticalActivity = Activity(Of CAlphabeticalActivity)()
+        ' The bank fills each column downwards, column by column.
+        Dim lstBank As List(Of String) = m_program.Ui(Function() objOrder.MyWordBank.Table.Rows.Cast(Of CRow).SelectMany(Function(r) r.Labels.Cast(Of CLabel)) _
+                                                      .OrderBy(Function(l) l.Left).ThenBy(Function(l) l.Top).Select(Function(l) l.Text.ToUpperInvariant).ToList)
+        Assert.Equal(WorkingWords(objOrder).OrderBy(Function(s) s), lstBank.OrderBy(Function(s) s))
+        Assert.NotEqual(lstBank.OrderBy(Function(s) s, StringComparer.Ordinal), lstBank)
+        Assert.Empty(m_program.TakeErrors())
+    End Sub
+
     ''' <summary>Each clue's number starts its word in the grid, across or down.</summary>
     <Fact>
     Public Sub CrosswordNumbersLeadToTheirWordsInTheGrid()

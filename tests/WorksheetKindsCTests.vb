@@ -318,6 +318,36 @@ Public Class WorksheetKindsCTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A text with LF line ends alone, as the wizard and the Text Editor save it here, gives each
+    ''' text worksheet the lines that the same text with CR LF line ends gives.
+    ''' </summary>
+    <Fact>
+    Public Sub ATextWithLfLineEndsLaysOutAsWithCrLf()
+        Dim strText As String = "Tomatoes grow slowly in the garden behind the old house, and they grow tall and red in the summer sun." & vbLf &
+            "Bees visit the flowers every morning, and they carry the pollen home to the hive before it rains." & vbLf
+        Dim strFolder As String = Workspace.AppSettings.TextFilesFolder
+        File.WriteAllText(Path.Combine(strFolder, "Kinds C Garden LF.txt"), strText)
+        File.WriteAllText(Path.Combine(strFolder, "Kinds C Garden CRLF.txt"), strText.Replace(vbLf, vbCrLf))
+        Try
+            For Each strKind As String In {"Cloze", "Cryptogram", "Punctuation"}
+                OpenFromTree(strKind)
+                Dim lstLines As New List(Of String())
+                For Each strFile As String In {"Kinds C Garden CRLF", "Kinds C Garden LF"}
+                    PickDataFile(strFile)
+                    lstLines.Add(m_program.Ui(Function() CType(CType(Workspace.ActiveActivity, Object).TextPages, CTextPageCollection).Cast(Of CTextPage) _
+                                              .SelectMany(Function(p) p.TextLines.Cast(Of CTextLine)).Select(Function(l) l.Text).ToArray))
+                Next
+                Assert.True(lstLines(0).Length > 2, strKind)
+                Assert.Equal(lstLines(0), lstLines(1))
+            Next
+            Assert.Empty(m_program.TakeErrors())
+        Finally
+            File.Delete(Path.Combine(strFolder, "Kinds C Garden LF.txt"))
+            File.Delete(Path.Combine(strFolder, "Kinds C Garden CRLF.txt"))
+        End Try
+    End Sub
+
     ''' <summary>An empty text file is a harmless mistake: the text worksheets stay blank, with no error.</summary>
     <Fact>
     Public Sub AnEmptyTextLeavesEachTextWorksheetBlank()

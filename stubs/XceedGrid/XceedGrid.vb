@@ -1157,6 +1157,17 @@ Namespace Global.Xceed.Grid
         End Function
 
         Private Function PrintPage(ByVal e As PrintPageEventArgs, ByVal firstRow As Integer) As Integer
+            ' Mono's printer graphics place text in points but lines in hundredths of an inch, so
+            ' there the page is drawn as a picture at three times the size, as the program prints
+            ' its worksheets, and the picture is printed.
+            Dim g As Graphics = e.Graphics
+            Dim sheet As Bitmap = Nothing
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                sheet = New Bitmap(e.PageBounds.Width * 3, e.PageBounds.Height * 3)
+                g = Graphics.FromImage(sheet)
+                g.Clear(Color.White)
+                g.ScaleTransform(3, 3)
+            End If
             Dim totalWidth As Integer = 0
             For Each c As Column In m_columns
                 totalWidth += c.Width
@@ -1169,7 +1180,7 @@ Namespace Global.Xceed.Grid
             Next
             Dim y As Single = bounds.Top
             Using bold As New Font(Font, FontStyle.Bold)
-                y += PrintLine(e.Graphics, titles, bold, bounds.Left, y, scale, True)
+                y += PrintLine(g, titles, bold, bounds.Left, y, scale, True)
             End Using
             Dim index As Integer = firstRow
             While index < m_dataRows.Count
@@ -1177,12 +1188,17 @@ Namespace Global.Xceed.Grid
                 For i As Integer = 0 To texts.Length - 1
                     texts(i) = Convert.ToString(m_dataRows(index).Cells(i).Value)
                 Next
-                Dim height As Single = PrintLine(e.Graphics, texts, Font, bounds.Left, y, scale, False)
+                Dim height As Single = PrintLine(g, texts, Font, bounds.Left, y, scale, False)
                 If y + height > bounds.Bottom AndAlso index > firstRow Then Exit While
-                y += PrintLine(e.Graphics, texts, Font, bounds.Left, y, scale, True)
+                y += PrintLine(g, texts, Font, bounds.Left, y, scale, True)
                 index += 1
             End While
             e.HasMorePages = index < m_dataRows.Count
+            If sheet IsNot Nothing Then
+                g.Dispose()
+                e.Graphics.DrawImage(sheet, 0, 0, e.PageBounds.Width, e.PageBounds.Height)
+                sheet.Dispose()
+            End If
             Return index
         End Function
 

@@ -89,6 +89,24 @@ Public Class ProgramFixture
         End SyncLock
     End Sub
 
+    ''' <summary>
+    ''' Tools > Worksheet Wizard as a user runs it: Next, the kind, Next, then the data pages, which
+    ''' fillData fills and leaves on the title page, then the title, Next and Finish.
+    ''' </summary>
+    Public Sub RunWizard(ByVal strKind As String, ByVal strTitle As String, ByVal fillData As Action(Of FWizard))
+        Drive("FWizard", Sub(frm)
+                             Dim objWizard As FWizard = CType(frm, FWizard)
+                             Press(frm, "Next >")
+                             objWizard.treWorksheets.SelectedNode = objWizard.treWorksheets.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text = strKind)
+                             Press(frm, "Next >")
+                             fillData(objWizard)
+                             objWizard.txtWorksheetTitle.Text = strTitle
+                             Press(frm, "Next >")
+                             Press(frm, "Finish")
+                         End Sub)
+        Click("btnWizard")
+    End Sub
+
     ''' <summary>Clicks the dialog's visible, enabled button with that text (without the accelerator).</summary>
     Public Shared Sub Press(ByVal frm As Control, ByVal strText As String)
         AllControls(frm).OfType(Of Button).First(Function(b) b.Visible AndAlso b.Enabled AndAlso b.Text.Replace("&", "") = strText).PerformClick()

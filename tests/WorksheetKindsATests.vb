@@ -74,31 +74,23 @@ Public Class WorksheetKindsATests
     ''' </summary>
     Private Sub RunWizard(ByVal strKind As String, ByVal strTitle As String, ByVal strFile As String, Optional ByVal astrWordsAndClues() As String = Nothing)
         Dim intTabs As Integer = m_program.Ui(Function() Workspace.tabWorkspace.TabPages.Count)
-        m_program.Drive("FWizard", Sub(frm)
-                                       Dim objWizard As FWizard = CType(frm, FWizard)
-                                       ProgramFixture.Press(frm, "Next >")
-                                       objWizard.treWorksheets.SelectedNode = objWizard.treWorksheets.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text = strKind)
-                                       ProgramFixture.Press(frm, "Next >")
-                                       If astrWordsAndClues Is Nothing Then
-                                           objWizard.optSelectWordList.Checked = True
-                                           ProgramFixture.Press(frm, "Next >")
-                                           objWizard.lstWordListFiles.SelectedIndex = objWizard.lstWordListFiles.FindString(strFile)
-                                       Else
-                                           objWizard.optCreateWordList.Checked = True
-                                           ProgramFixture.Press(frm, "Next >")
-                                           objWizard.txtWordListName.Text = strFile
-                                           For i As Integer = 0 To astrWordsAndClues.Length - 1 Step 2
-                                               Dim objRow As Xceed.Grid.DataRow = objWizard.grdWordList.DataRows.AddNew()
-                                               objRow.Cells(0).Value = astrWordsAndClues(i)
-                                               objRow.Cells(1).Value = astrWordsAndClues(i + 1)
-                                           Next
-                                       End If
-                                       ProgramFixture.Press(frm, "Next >")
-                                       objWizard.txtWorksheetTitle.Text = strTitle
-                                       ProgramFixture.Press(frm, "Next >")
-                                       ProgramFixture.Press(frm, "Finish")
-                                   End Sub)
-        m_program.Click("btnWizard")
+        m_program.RunWizard(strKind, strTitle, Sub(objWizard)
+                                                   If astrWordsAndClues Is Nothing Then
+                                                       objWizard.optSelectWordList.Checked = True
+                                                       ProgramFixture.Press(objWizard, "Next >")
+                                                       objWizard.lstWordListFiles.SelectedIndex = objWizard.lstWordListFiles.FindString(strFile)
+                                                   Else
+                                                       objWizard.optCreateWordList.Checked = True
+                                                       ProgramFixture.Press(objWizard, "Next >")
+                                                       objWizard.txtWordListName.Text = strFile
+                                                       For i As Integer = 0 To astrWordsAndClues.Length - 1 Step 2
+                                                           Dim objRow As Xceed.Grid.DataRow = objWizard.grdWordList.DataRows.AddNew()
+                                                           objRow.Cells(0).Value = astrWordsAndClues(i)
+                                                           objRow.Cells(1).Value = astrWordsAndClues(i + 1)
+                                                       Next
+                                                   End If
+                                                   ProgramFixture.Press(objWizard, "Next >")
+                                               End Sub)
         Dim dtmEnd As Date = Now.AddSeconds(30)
         Do Until m_program.Ui(Function() Workspace.tabWorkspace.TabPages.Count) > intTabs OrElse Now > dtmEnd
             Threading.Thread.Sleep(100)

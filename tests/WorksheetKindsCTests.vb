@@ -54,30 +54,22 @@ Public Class WorksheetKindsCTests
     ''' grid (astrSentences), then the title and Finish.
     ''' </summary>
     Private Sub RunWizard(ByVal strKind As String, ByVal strTitle As String, ByVal strFile As String, Optional ByVal astrSentences() As String = Nothing)
-        m_program.Drive("FWizard", Sub(frm)
-                                       Dim objWizard As FWizard = CType(frm, FWizard)
-                                       ProgramFixture.Press(frm, "Next >")
-                                       objWizard.treWorksheets.SelectedNode = objWizard.treWorksheets.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text = strKind)
-                                       ProgramFixture.Press(frm, "Next >")
-                                       If astrSentences IsNot Nothing Then
-                                           objWizard.optCreateSentence.Checked = True
-                                           ProgramFixture.Press(frm, "Next >")
-                                           objWizard.txtSentenceCollectionName.Text = strTitle
-                                           For Each strSentence As String In astrSentences
-                                               objWizard.grdSentenceCreate.DataRows.AddNew().Cells(0).Value = strSentence
-                                           Next
-                                           ProgramFixture.Press(frm, "Next >")
-                                       ElseIf strFile IsNot Nothing Then
-                                           objWizard.optSelectText.Checked = True
-                                           ProgramFixture.Press(frm, "Next >")
-                                           objWizard.lstTextSelections.SelectedIndex = objWizard.lstTextSelections.FindString(strFile)
-                                           ProgramFixture.Press(frm, "Next >")
-                                       End If
-                                       objWizard.txtWorksheetTitle.Text = strTitle
-                                       ProgramFixture.Press(frm, "Next >")
-                                       ProgramFixture.Press(frm, "Finish")
-                                   End Sub)
-        m_program.Click("btnWizard")
+        m_program.RunWizard(strKind, strTitle, Sub(objWizard)
+                                                   If astrSentences IsNot Nothing Then
+                                                       objWizard.optCreateSentence.Checked = True
+                                                       ProgramFixture.Press(objWizard, "Next >")
+                                                       objWizard.txtSentenceCollectionName.Text = strTitle
+                                                       For Each strSentence As String In astrSentences
+                                                           objWizard.grdSentenceCreate.DataRows.AddNew().Cells(0).Value = strSentence
+                                                       Next
+                                                       ProgramFixture.Press(objWizard, "Next >")
+                                                   ElseIf strFile IsNot Nothing Then
+                                                       objWizard.optSelectText.Checked = True
+                                                       ProgramFixture.Press(objWizard, "Next >")
+                                                       objWizard.lstTextSelections.SelectedIndex = objWizard.lstTextSelections.FindString(strFile)
+                                                       ProgramFixture.Press(objWizard, "Next >")
+                                                   End If
+                                               End Sub)
     End Sub
 
     ''' <summary>Selects the option row of the group in the grid and presses its ellipsis button.</summary>

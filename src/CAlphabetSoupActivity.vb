@@ -482,13 +482,13 @@ Imports System.Xml.XPath
                 Dim chars() As Char = objNewCell.Labels("question").Text.ToCharArray
                 Dim charsToRemove() As Char = {"-"c, "'"c, "."c, ","c, "’"c, " "c}
                 strAnswer = objNewCell.Labels("answer").Text.Trim
-                While strAnswer.IndexOfAny(charsToRemove) > 0
+                While strAnswer.IndexOfAny(charsToRemove) >= 0
                     strAnswer = strAnswer.Remove(strAnswer.IndexOfAny(charsToRemove), 1)
                 End While
                 strQuestion = objNewCell.Labels("question").Text
-                ' IndexOf takes the first occurrence in the line. The capsule is drawn there, even
-                ' if the same letters also occur in the random padding before the word.
-                intAnswerStart = strQuestion.IndexOf(strAnswer)
+                ' The word always covers the middle column, so the search starts at the first
+                ' position from which it can reach that column, past padding further left.
+                intAnswerStart = strQuestion.IndexOf(strAnswer, If(strAnswer = String.Empty, 0, Math.Max(0, intWordLength - strAnswer.Length)))
                 intAnswerEnd = intAnswerStart + strAnswer.Length
                 For intCount = 0 To intLineLength - 1
                     If intCount = 0 Then
@@ -672,7 +672,7 @@ Imports System.Xml.XPath
             Dim chars() As Char = {"-"c, "'"c, "."c, ","c, "’"c, " "c}
             For intCount = 0 To ActiveWordList.Count - 1
                 strWord = ActiveWordList.Item(intCount).Word
-                While strWord.IndexOfAny(chars) > 0
+                While strWord.IndexOfAny(chars) >= 0
                     strWord = strWord.Remove(strWord.IndexOfAny(chars), 1)
                 End While
                 ActiveWordList.Item(intCount).ModifiedWord = strWord
@@ -1357,6 +1357,7 @@ Imports System.Xml.XPath
                         objGraphics.DrawLine(myPen, objCapsule.LineR.X1, objCapsule.LineR.Y1, objCapsule.LineR.X2, objCapsule.LineR.Y2)
                         objGraphics.DrawBezier(myPen, objCapsule.BezierStart.Point1, objCapsule.BezierStart.Point2, objCapsule.BezierStart.Point3, objCapsule.BezierStart.Point4)
                         objGraphics.DrawBezier(myPen, objCapsule.BezierEnd.Point1, objCapsule.BezierEnd.Point2, objCapsule.BezierEnd.Point3, objCapsule.BezierEnd.Point4)
+                        myPen.Dispose()
                     End If
                     If objCapsule.Style = "Lines" Then
                         objCapsule.GetLineDimensions(sngZoom, intLeftOffSet, intTopOffSet)
@@ -1366,6 +1367,7 @@ Imports System.Xml.XPath
                         sngY2 = objCapsule.LineC.Y2
                         myPen = New Pen(objCapsule.Color, sngLineWidth)
                         objGraphics.DrawLine(myPen, sngX1, sngY1, sngX2, sngY2)
+                        myPen.Dispose()
                     End If
                 Next
             End If
@@ -1386,6 +1388,7 @@ Imports System.Xml.XPath
                             sngY2 = sngLabelTop
                             myPen = New Pen(objLabel.Borders.Color, sngLineWidth)
                             objGraphics.DrawLine(myPen, sngX1, sngY1, sngX2, sngY2)
+                            myPen.Dispose()
                         End If
                         If objLabel.Borders.Left Then
                             sngX1 = sngLabelLeft
@@ -1394,6 +1397,7 @@ Imports System.Xml.XPath
                             sngY2 = sngLabelTop + sngLabelHeight
                             myPen = New Pen(objLabel.Borders.Color, sngLineWidth)
                             objGraphics.DrawLine(myPen, sngX1, sngY1, sngX2, sngY2)
+                            myPen.Dispose()
                         End If
                         If objLabel.Borders.Right Then
                             sngX1 = sngLabelLeft + sngLabelWidth
@@ -1402,6 +1406,7 @@ Imports System.Xml.XPath
                             sngY2 = sngLabelTop + sngLabelHeight
                             myPen = New Pen(objLabel.Borders.Color, sngLineWidth)
                             objGraphics.DrawLine(myPen, sngX1, sngY1, sngX2, sngY2)
+                            myPen.Dispose()
                         End If
                         If objLabel.Borders.Bottom Then
                             sngX1 = sngLabelLeft
@@ -1410,6 +1415,7 @@ Imports System.Xml.XPath
                             sngY2 = sngLabelTop + sngLabelHeight
                             myPen = New Pen(objLabel.Borders.Color, sngLineWidth)
                             objGraphics.DrawLine(myPen, sngX1, sngY1, sngX2, sngY2)
+                            myPen.Dispose()
                         End If
                     End If
                     ' Answer labels keep their borders but lose their text when answers are
@@ -1426,6 +1432,8 @@ Imports System.Xml.XPath
                     Else
                         objGraphics.DrawString(objLabel.Text, objFont, brushFont, sngLabelLeft, sngLabelTop, objStringFormat)
                     End If
+                    objFont.Dispose()
+                    brushFont.Dispose()
                 Next
             Next
         Catch ex As Exception

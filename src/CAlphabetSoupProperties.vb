@@ -48,9 +48,8 @@ Public Class CAlphabetSoupProperties
             ' Numbers are clamped to 5–100 and anything non-numeric falls back to 25. For example,
             ' "150" is stored as "100" and "2" as "5".
             If IsNumeric(Value) Then
-                Dim i As Integer = Integer.Parse(Value)
-                If i > 100 Then Value = "100"
-                If i < 5 Then Value = "5"
+                Dim i As Integer = CInt(Math.Max(5, Math.Min(100, CDbl(Value))))
+                Value = i.ToString()
             Else
                 Value = "25"
             End If

@@ -733,7 +733,8 @@ Public Class CAlphabeticalActivity
                 ' Clues start below the word table on the last page, so ActivityLayout must have
                 ' set ActualHeight first.
                 sngTempTop = ActivityPageTables(intPage).Top + ActivityPageTables(intPage).ActualHeight
-                sngTempHeight = .Height - AlphabetTable.Height - ActivityPageTables(intPage).ActualHeight
+                sngTempHeight = .Height - ActivityPageTables(intPage).ActualHeight
+                If intPage = 0 Then sngTempHeight -= AlphabetTable.Height
             End With
 
             MyClues.Build(Me, ActiveWordList, True, Me.Clues.MyCluesFont, Clues.MyCluesColor, sngTempWidth, sngTempLeft, _
@@ -765,8 +766,8 @@ Public Class CAlphabeticalActivity
                 ' The word table's column height counts toward used space only while the last page
                 ' still has a word table. Otherwise the clue table alone fills that page.
                 If ActivityPageTables.Count = Pages.Count Then
-                    sngUsedHeight = ActivityPageTables(ActivityPageTables.Count - 1).Columns.Item(0).Height + _
-                                    AlphabetTable.Height
+                    sngUsedHeight = ActivityPageTables(ActivityPageTables.Count - 1).Columns.Item(0).Height
+                    If intPage = 0 Then sngUsedHeight += AlphabetTable.Height
                 End If
                 ' 20 units of spacing go into the used height, and the bank starts 10 below the
                 ' clues.
@@ -774,7 +775,8 @@ Public Class CAlphabeticalActivity
                 sngTempTop = MyClues.Tables(MyClues.Tables.Count - 1).Top + _
                                 MyClues.Tables(MyClues.Tables.Count - 1).ActualHeight + 10
             Else
-                sngUsedHeight = ActivityPageTables(ActivityPageTables.Count - 1).Columns.Item(0).Height + AlphabetTable.Height
+                sngUsedHeight = ActivityPageTables(ActivityPageTables.Count - 1).Columns.Item(0).Height
+                If intPage = 0 Then sngUsedHeight += AlphabetTable.Height
                 sngTempTop = Pages(intPage).WorkArea.Top + sngUsedHeight + 10
             End If
 
@@ -816,24 +818,27 @@ Public Class CAlphabeticalActivity
             If General.AlphabeticalOrder = "Descending" Then
                 For intWord = ThisListBox.Items.Count - 1 To 0 Step -1
                     'get the next alphabetical word in the listbox
+                    If intWord = ThisListBox.Items.Count - 1 OrElse CStr(ThisListBox.Items(intWord)) <> CStr(ThisListBox.Items(intWord + 1)) Then
                     For intWord2 = 0 To WorkingWordList.Count - 1
-                        ' Every sorted entry is matched against the whole word list, so a word
-                        ' listed n times is added n×n times. The cell loop below fills only as
-                        ' many cells as ActivityDataTable holds, so the extra copies are cut off
-                        ' at the end.
+                        ' Each distinct sorted entry is matched against the whole word list once,
+                        ' so a word listed n times is added n times. The cell loop below fills only
+                        ' as many cells as ActivityDataTable holds.
                         If CStr(ThisListBox.Items(intWord)) = WorkingWordList.Item(intWord2).Word Then
                             ActiveWordList.Add(WorkingWordList.Item(intWord2))
                         End If
                     Next
+                    End If
                 Next
             Else
                 For intWord = 0 To ThisListBox.Items.Count - 1
                     'get the next alphabetical word in the listbox
+                    If intWord = 0 OrElse CStr(ThisListBox.Items(intWord)) <> CStr(ThisListBox.Items(intWord - 1)) Then
                     For intWord2 = 0 To WorkingWordList.Count - 1
                         If CStr(ThisListBox.Items(intWord)) = WorkingWordList.Item(intWord2).Word Then
                             ActiveWordList.Add(WorkingWordList.Item(intWord2))
                         End If
                     Next
+                    End If
                 Next
             End If
             intWord = 0
@@ -1416,6 +1421,8 @@ Public Class CAlphabeticalActivity
                                 ' text neither wraps nor clips.
                                 objGraphics.DrawString(ThisLabel.Text, ThisFont, ThisBrush, sngLeftWS, sngTopWS, objStringFormat)
                             End If
+                            ThisFont.Dispose()
+                            ThisBrush.Dispose()
                         End If
                     Next
 
@@ -1431,6 +1438,7 @@ Public Class CAlphabeticalActivity
                             sngY3 = ThisLine.Y2 * sngZoom - intTopOffSet
                             ThisPen = New System.Drawing.Pen(ThisLine.Color, sngLineHeight)
                             objGraphics.DrawLine(ThisPen, sngY0, sngY2, sngY1, sngY3)
+                            ThisPen.Dispose()
 
                         End If
                     Next
@@ -1455,6 +1463,7 @@ Public Class CAlphabeticalActivity
                             sngY3 = sngTopWS
                             ThisPen = New System.Drawing.Pen(Cell.Borders.Color, sngLineHeight)
                             objGraphics.DrawLine(ThisPen, sngY0, sngY2, sngY1, sngY3)
+                            ThisPen.Dispose()
                         End If
                         If Cell.Borders.Left = True Then
                             sngY0 = sngLeftWS
@@ -1463,6 +1472,7 @@ Public Class CAlphabeticalActivity
                             sngY3 = sngTopWS + sngHeightWS
                             ThisPen = New System.Drawing.Pen(Cell.Borders.Color, sngLineHeight)
                             objGraphics.DrawLine(ThisPen, sngY0, sngY2, sngY1, sngY3)
+                            ThisPen.Dispose()
                         End If
 
                         If Cell.Borders.Right = True Then
@@ -1472,6 +1482,7 @@ Public Class CAlphabeticalActivity
                             sngY3 = sngTopWS + sngHeightWS
                             ThisPen = New System.Drawing.Pen(Cell.Borders.Color, sngLineHeight)
                             objGraphics.DrawLine(ThisPen, sngY0, sngY2, sngY1, sngY3)
+                            ThisPen.Dispose()
                         End If
 
                         If Cell.Borders.Bottom = True Then
@@ -1481,6 +1492,7 @@ Public Class CAlphabeticalActivity
                             sngY3 = sngTopWS + sngHeightWS
                             ThisPen = New System.Drawing.Pen(Cell.Borders.Color, sngLineHeight)
                             objGraphics.DrawLine(ThisPen, sngY0, sngY2, sngY1, sngY3)
+                            ThisPen.Dispose()
                         End If
                     End If
                     For Each ThisLabel In Cell.Labels
@@ -1504,6 +1516,8 @@ Public Class CAlphabeticalActivity
                             Else
                                 objGraphics.DrawString(ThisLabel.Text, ThisFont, ThisBrush, sngLeftWS, sngTopWS, objStringFormat)
                             End If
+                            ThisFont.Dispose()
+                            ThisBrush.Dispose()
                         End If
                     Next
 
@@ -1517,6 +1531,7 @@ Public Class CAlphabeticalActivity
                             sngY3 = ThisLine.Y2 * sngZoom - intTopOffSet
                             ThisPen = New System.Drawing.Pen(ThisLine.Color, sngLineHeight)
                             objGraphics.DrawLine(ThisPen, sngY0, sngY2, sngY1, sngY3)
+                            ThisPen.Dispose()
 
                         End If
                     Next

@@ -33,12 +33,13 @@ Public Class CAlphabeticalProperties
         End Get
         Set(ByVal value As String)
             ' Out-of-range numbers are clamped and anything non-numeric falls back to the default,
-            ' so "150" becomes "100", "3" becomes "5" and "abc" becomes "25". In-range input is
-            ' stored as typed.
+            ' so "150" becomes "100", "3" becomes "5" and "abc" becomes "25". In-range
+            ' numbers are stored as whole numbers, fractions rounded.
             If IsNumeric(value) Then
-                Dim i As Integer = Integer.Parse(value)
-                If i > 100 Then value = "100"
-                If i < 5 Then value = "5"
+                Dim d As Double = CDbl(value)
+                If d > 100 Then value = "100"
+                If d < 5 Then value = "5"
+                If d >= 5 AndAlso d <= 100 Then value = CInt(d).ToString()
             Else
                 value = "25"
             End If

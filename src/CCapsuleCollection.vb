@@ -38,6 +38,9 @@ Public Class CCapsuleCollection
                 MessageBox.Show("Index not valid!")
             Else
                 List.RemoveAt(index)
+                For intPos As Integer = index To Count - 1
+                    CType(List.Item(intPos), CCapsule).Index = intPos
+                Next
             End If
         Catch ex As Exception
             MExceptionHandler.HandleException(m_strModuleName, ex)
@@ -57,6 +60,9 @@ Public Class CCapsuleCollection
                             MessageBox.Show("Index not valid!")
                         Else
                             List.RemoveAt(intIndex)
+                            For intPos As Integer = intIndex To Count - 1
+                                CType(List.Item(intPos), CCapsule).Index = intPos
+                            Next
                         End If
                         ' Leaving at once matters, because the list enumerator throws if
                         ' enumeration continues after RemoveAt.

@@ -42,7 +42,7 @@ Public Class CCellCollection
             If Not (strKey = Nothing) Then
                 For Each Cell As CCell In Me
                     If Cell.Key = strKey Then
-                        intIndex = Cell.Index
+                        intIndex = List.IndexOf(Cell)
                         ' Now, make sure it is in range
                         If (intIndex > Count - 1) Or (intIndex < 0) Then
                             MessageBox.Show("Index not valid!")
@@ -79,7 +79,7 @@ Public Class CCellCollection
                 If Not (strKey = Nothing) Then
                     For Each Cell As CCell In Me
                         If Cell.Key() = strKey Then
-                            Return CType(List.Item(Cell.Index), CCell)
+                            Return Cell
                         End If
                     Next
                 End If

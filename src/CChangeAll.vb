@@ -88,7 +88,7 @@ Public Class CChangeAllCollection
 				' entry with a matching key is removed.
 				For Each child As CChangeAll In Me
 					If child.Key = strKey Then
-						Dim intIndex As Integer = child.Index
+						Dim intIndex As Integer = List.IndexOf(child)
 						If intIndex > Count - 1 Or intIndex < 0 Then
 							System.Windows.Forms.MessageBox.Show("Index not valid!")
 						Else
@@ -127,7 +127,7 @@ Public Class CChangeAllCollection
 				If Not (strKey = vbNullString) Then
 					For Each child As CChangeAll In Me
 						If child.Key = strKey Then
-							Item = CType(List.Item(child.Index), CChangeAll)
+							Item = child
 							Exit For
 						End If
 					Next

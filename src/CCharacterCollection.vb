@@ -54,9 +54,9 @@ Public Class CCharacterCollection
 
 				For Each Character In Me
 					If Character.Key = strKey Then
-						' Removes by the stored Index, not the loop position, so this relies
-						' on Index still matching the item's place.
-						intIndex = Character.Index
+						' Removes by the item's current position in the list, not by the
+						' stored Index, which may be out of date after earlier removals.
+						intIndex = List.IndexOf(Character)
 						If intIndex > Me.Count - 1 Or intIndex < 0 Then
 							System.Windows.Forms.MessageBox.Show("Index not valid!")
 						Else
@@ -97,7 +97,7 @@ Public Class CCharacterCollection
 						If Character.Key = strKey Then
 							' The first item with a matching key wins. If none matches, the
 							' property returns Nothing.
-							Return CType(List(Character.Index), CCharacter)
+							Return Character
 						End If
 					Next
 				End If

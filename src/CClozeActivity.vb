@@ -180,6 +180,7 @@ Public Class CClozeActivity
             ' Layout uses the loaded cloze text and cut words. Pages is not cleared before
             ' AddNewPage here.
             If Not TextBlock.Text.Trim = String.Empty Then
+                CurrentTextBlock.Text = TextBlock.Text
                 ActivityLayout()
                 IncrementProgressBar(1)
             End If
@@ -445,6 +446,8 @@ Public Class CClozeActivity
 
             intCounter = 0
             intIndex1 = 0
+            g.Dispose()
+            txt.Dispose()
             ' Same trailing-slot rule as the exercise loop: UBound is the stored line count.
             intMaxLines = UBound(arrWordList)
             intPageCount = 0
@@ -466,10 +469,10 @@ Public Class CClozeActivity
                     intCounter += 1
                 Else
                     intPageCount += 1
+                    If intPageCount > Pages.Count - 1 Then AddNewPage()
                     objTextPage = New CTextPage
-                    ' This loop never adds pages. It reuses the pages added by the exercise loop
-                    ' above, so the answer text has to fit in no more pages than the exercise
-                    ' text.
+                    ' This loop reuses the pages added by the exercise loop above and adds a page
+                    ' only when the answer text runs past them.
                     objTextPage.Height = Pages(intPageCount).WorkArea.Height
                     objTextPage.Width = Pages(intPageCount).WorkArea.Width
                     objTextPage.Left = Pages(intPageCount).WorkArea.Left
@@ -581,7 +584,7 @@ Public Class CClozeActivity
                 If strChar = vbCr Then
                     intNextIndex = intCharIndex - 1
                     Try
-                        If intNextIndex - intIndex2 > 1 Then
+                        If intNextIndex - intIndex2 > 0 Then
                             ' intIndex2 stays 0, so this takes the first intNextIndex characters,
                             ' which is the whole pending line.
                             strTempText = strLine.Substring(intIndex2, intNextIndex)
@@ -623,6 +626,10 @@ Public Class CClozeActivity
                                         Exit For
                                     End If
                                 Next
+                                If intSpaceIndex < 0 Then
+                                    intSpaceIndex = Math.Max(intCharIndex - 1, 1)
+                                    intLastSpaceDistance = intCharIndex - intSpaceIndex + 1
+                                End If
                                 intNextIndex = intSpaceIndex
                                 intLineCount += 1
                                 ' The array is resized to intLineCount rather than intLineCount -
@@ -654,6 +661,8 @@ Public Class CClozeActivity
                 End If
                 intCharIndex += 1
             Next
+            g.Dispose()
+            txt.Dispose()
             Return arrLines
 
         Catch ex As Exception
@@ -1028,6 +1037,8 @@ Public Class CClozeActivity
                         Y = (objLine.Top * sngZoom) - intTopOffSet
                         objGraphics.DrawString(objLine.Text, textFont, stringBrush, X, Y, objStringFormat)
                     Next
+                    textFont.Dispose()
+                    stringBrush.Dispose()
                 End If
             Else
                 If intPageNumber > ModifiedTextPages.Count - 1 Then Exit Sub
@@ -1050,6 +1061,8 @@ Public Class CClozeActivity
                         Y = (objLine.Top * sngZoom) - intTopOffSet
                         objGraphics.DrawString(objLine.Text, textFont, stringBrush, X, Y, objStringFormat)
                     Next
+                    textFont.Dispose()
+                    stringBrush.Dispose()
                 End If
             End If
 

@@ -283,7 +283,7 @@ Public Class CClues
 
             ' If even the first clue does not fit on the start page, layout moves to a new page.
             ' The table for that page lands at the incremented StartingPage index.
-            If sngHeight < Cells.Item(0).Height Then
+            If intCellCount > 0 AndAlso sngHeight < Cells.Item(0).Height Then
                 ' TOO BIG THEN BREAK IT TO A NEW TABLE
                 StartingPage += 1
 
@@ -460,6 +460,8 @@ Public Class CClues
                                 Else
                                     objGraphics.DrawString(objLabel.Text, objLabelFont, objBrush, intLeft, intTop, objStringFormat)
                                 End If
+                                objBrush.Dispose()
+                                objLabelFont.Dispose()
                             Next
                         Next
                     Next

@@ -47,7 +47,7 @@ Public Class CColumnCollection
         For Each objColumn As CColumn In Me
           ' Only the first item with a matching key is removed.
           If objColumn.Key = strKey Then
-            Dim index As Integer = objColumn.Index
+            Dim index As Integer = Me.List.IndexOf(objColumn)
             If index > (Count - 1) Or index < 0 Then
               MessageBox.Show("Index not valid!")
             Else
@@ -80,7 +80,7 @@ Public Class CColumnCollection
         If strKey <> Nothing Then
           For Each objColumn As CColumn In Me
             If objColumn.Key = strKey Then
-              Return CType(Me.List(objColumn.Index), CColumn)
+              Return objColumn
             End If
           Next
         End If

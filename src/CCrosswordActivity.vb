@@ -3765,6 +3765,7 @@ endcrossword:
 
                         brushCell = New SolidBrush(objCell.BackColor)
                         objGraphics.FillRectangle(brushCell, r)
+                        brushCell.Dispose()
 
 
                     Next
@@ -3854,6 +3855,8 @@ endcrossword:
                                 Else
                                     objGraphics.DrawString(oL.Text, objFont, rectbrush, x, y, objStringFormat)
                                 End If
+                                objFont.Dispose()
+                                rectbrush.Dispose()
 
                             Else
 
@@ -3877,6 +3880,8 @@ endcrossword:
                                     Else
                                         objGraphics.DrawString(oL.AnswerText, objFont, rectbrush, x, y, objStringFormat)
                                     End If
+                                    objFont.Dispose()
+                                    rectbrush.Dispose()
 
                                 Else
 
@@ -3898,6 +3903,8 @@ endcrossword:
                                     Else
                                         objGraphics.DrawString(oL.Text, objFont, rectbrush, x, y, objStringFormat)
                                     End If
+                                    objFont.Dispose()
+                                    rectbrush.Dispose()
 
                                 End If
 

@@ -414,9 +414,9 @@ Public Class CCrosswordClues
     End Function
 
     ''' <summary>
-    ''' Places the taller column first because only this pass adds pages. The second column
-    ''' reuses the tables it created and never adds any. Every new table is paired with a new
-    ''' page, which keeps Tables(i) on page i, the index Draw relies on.
+    ''' Places the taller column first, so it usually creates the pages. The second column
+    ''' reuses the tables it created and adds a page only when it needs more. Every new table
+    ''' is paired with a new page, which keeps Tables(i) on page i, the index Draw relies on.
     ''' </summary>
     Private Sub ProcessClues(ByVal objParent As CCrosswordActivity)
         Try
@@ -566,9 +566,23 @@ Public Class CCrosswordClues
 
             For Each objCell In objCells
 
-                ' Moves on to the next table, which the first pass already created.
+                ' Moves on to the next table, adding a page when the first pass made too few.
                 If sngRemainingHeight < objCell.Height Then
                     intTableNumber += 1
+                    If intTableNumber >= Me.Tables.Count Then
+                        intPageNumber += 1
+
+                        objParent.AddNewPage()
+                        objWorkAreaRectangle = objParent.Pages(intPageNumber).WorkArea
+
+                        objTable = New CTable
+                        objTable.Width = objWorkAreaRectangle.Width
+                        objTable.Left = objWorkAreaRectangle.Left
+                        objTable.Top = objWorkAreaRectangle.Top
+                        objTable.Height = objWorkAreaRectangle.Height
+
+                        Me.Tables.Add(objTable)
+                    End If
                     objCurrentTable = Me.Tables(intTableNumber)
                     sngTableTop = objCurrentTable.Top
                     sngRemainingHeight = objCurrentTable.Height
@@ -581,6 +595,7 @@ Public Class CCrosswordClues
 
                 objCurrentTable.Cells.Add(objCell)
                 sngTableTop = objCell.Top + objCell.Height
+                objCurrentTable.ActualHeight = Math.Max(objCurrentTable.ActualHeight, sngTableTop - objCurrentTable.Top)
                 sngRemainingHeight -= objCell.Height
 
                 intCrossCount += 1
@@ -644,6 +659,8 @@ Public Class CCrosswordClues
                                                     objStringFormat)
 
                         End If
+                        myBrush.Dispose()
+                        fontDrawing.Dispose()
                     Next
                 Next
             End If

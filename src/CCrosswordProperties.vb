@@ -47,13 +47,14 @@ Public Class CCrosswordProperties
         End Get
         Set(ByVal Value As String)
             If IsNumeric(Value) Then
-                Dim intActivityMaximumWords As Integer = Integer.Parse(Value)
-                If intActivityMaximumWords > 100 Then
+                Dim dblActivityMaximumWords As Double = CDbl(Value)
+                If dblActivityMaximumWords > 100 Then
                     Value = "100"
                 End If
-                If intActivityMaximumWords < 5 Then
+                If dblActivityMaximumWords < 5 Then
                     Value = "5"
                 End If
+                Value = CInt(Value).ToString()
             Else
                 Value = "25"
             End If

@@ -49,6 +49,8 @@ Partial Public Class CCryptogramActivity
                         sngTop = objLine.Top * sngZoom - intTopOffSet
                         objGraphics.DrawString(objLine.Text, objFont, objBrush, sngLeft, sngTop, objStringFormat)
                     Next
+                    objFont.Dispose()
+                    objBrush.Dispose()
                 End If
             Else
                 If intPageNumber > ModifiedTextPages.Count - 1 Then
@@ -71,6 +73,8 @@ Partial Public Class CCryptogramActivity
                         sngTop = objLine.Top * sngZoom - intTopOffSet
                         objGraphics.DrawString(objLine.Text, objFont, objBrush, sngLeft, sngTop, objStringFormat)
                     Next
+                    objFont.Dispose()
+                    objBrush.Dispose()
                 End If
             End If
             '-------------------------------------------------------------------------------
@@ -109,6 +113,7 @@ Partial Public Class CCryptogramActivity
 
                                 objPen = New System.Drawing.Pen(objCell.Borders.[Color], sngPenWidth)
                                 objGraphics.DrawLine(objPen, x1, y1, x2, y2)
+                                objPen.Dispose()
                             End If
 
                             If objCell.Borders.Left Then
@@ -119,6 +124,7 @@ Partial Public Class CCryptogramActivity
 
                                 objPen = New System.Drawing.Pen(objCell.Borders.[Color], sngPenWidth)
                                 objGraphics.DrawLine(objPen, x1, y1, x2, y2)
+                                objPen.Dispose()
                             End If
 
                             If objCell.Borders.Right Then
@@ -129,6 +135,7 @@ Partial Public Class CCryptogramActivity
 
                                 objPen = New System.Drawing.Pen(objCell.Borders.[Color], sngPenWidth)
                                 objGraphics.DrawLine(objPen, x1, y1, x2, y2)
+                                objPen.Dispose()
                             End If
 
                             If objCell.Borders.Bottom Then
@@ -139,6 +146,7 @@ Partial Public Class CCryptogramActivity
 
                                 objPen = New System.Drawing.Pen(objCell.Borders.[Color], sngPenWidth)
                                 objGraphics.DrawLine(objPen, x1, y1, x2, y2)
+                                objPen.Dispose()
                             End If
                         End If
 
@@ -171,6 +179,8 @@ Partial Public Class CCryptogramActivity
                             Else
                                 objGraphics.DrawString(objLabel.Text, objFont, objBrush, sngLeft, sngTop, objStringFormat)
                             End If
+                            objFont.Dispose()
+                            objBrush.Dispose()
                         Next
 
                         For Each objCellLine In objCell.Lines
@@ -191,6 +201,7 @@ Partial Public Class CCryptogramActivity
 
                                 objPen = New System.Drawing.Pen(objCellLine.Color, sngPenWidth)
                                 objGraphics.DrawLine(objPen, x1, y1, x2, y2)
+                                objPen.Dispose()
                             End If
                         Next
 

@@ -7,6 +7,8 @@ Partial Public Class CCryptogramActivity
     ''' encoded text and the plain text are then wrapped and paged separately.
     ''' </summary>
     Private Sub ActivityLayout()
+        Dim objGraphics As System.Drawing.Graphics = Nothing
+        Dim objTempTextBox As New TextBox
         Try
 
             Dim strLines() As String
@@ -18,7 +20,6 @@ Partial Public Class CCryptogramActivity
             Dim intLineCounter As Integer = 0
             Dim objFont As System.Drawing.Font
             Dim objColor As System.Drawing.Color
-            Dim objGraphics As System.Drawing.Graphics
             Dim sngLineHeight As Single = 0.0
             Dim sngMaxWidth As Single = 0.0
             Dim sngPageTop As Single = 0.0
@@ -29,7 +30,6 @@ Partial Public Class CCryptogramActivity
             Dim sngTop As Single = 0.0
             Dim sngLineTop As Single = 0.0
             Dim objNewLine As CTextLine
-            Dim objTempTextBox As New TextBox
             Dim intPageCount As Integer = 0
             Dim objTable As CTable
 
@@ -174,9 +174,12 @@ Partial Public Class CCryptogramActivity
                 Else
                     'Add page..
                     intPageCount += 1
+                    If intPageCount >= Pages.Count Then
+                        AddNewPage()
+                    End If
 
                     objPage = New CTextPage
-                    ' Relies on a page already added by the encoded-text pass.
+                    ' Uses the page added by the encoded-text pass, or one added above.
                     objPage.Height = Pages(intPageCount).WorkArea.Height
                     objPage.Width = Pages(intPageCount).WorkArea.Width
                     objPage.Left = Pages(intPageCount).WorkArea.Left
@@ -197,6 +200,11 @@ Partial Public Class CCryptogramActivity
 
         Catch ex As Exception
             MExceptionHandler.HandleException(m_strModuleName, ex)
+        Finally
+            If objGraphics IsNot Nothing Then
+                objGraphics.Dispose()
+            End If
+            objTempTextBox.Dispose()
         End Try
 
     End Sub
@@ -350,17 +358,17 @@ Partial Public Class CCryptogramActivity
             Dim arrintRandomNumbers() As Integer
 
 
-            ' Copying the first ten values below requires at least ten script entries.
+            ' Slots beyond the script size are filled with -1, which matches no cell.
             ReDim arrintRandomNumbers(intScriptSize - 1)
 
             objRandomGenerator.RandomNumbers(arrintRandomNumbers)
 
             For intArrayCount = 0 To 4 Step +1
-                intFirstFive(intArrayCount) = arrintRandomNumbers(intArrayCount)
+                intFirstFive(intArrayCount) = If(intArrayCount < intScriptSize, arrintRandomNumbers(intArrayCount), -1)
             Next
             ' Both arrays take the leading values, so the five hints are a subset of the ten.
             For intArrayCount = 0 To 9 Step +1
-                intLastTen(intArrayCount) = arrintRandomNumbers(intArrayCount)
+                intLastTen(intArrayCount) = If(intArrayCount < intScriptSize, arrintRandomNumbers(intArrayCount), -1)
             Next
             'CharList: Filling table
             intCellCount = 0
@@ -372,8 +380,8 @@ Partial Public Class CCryptogramActivity
                     objLabel.DrawInRectangle = False
                     ' Top label: key letter in uppercase, horizontally centered in the cell.
                     objLabel.Text = strKeys(intCellCount).ToUpper
-                    objLabel.Width = MUtilities.GetStringWidth(objLabel.Text, Decoder.MyDecoderKeyFont)
-                    objLabel.Height = MUtilities.GetSingleLineStringHeight(objLabel.Text, Decoder.MyDecoderKeyFont)
+                    objLabel.Width = MUtilities.GetStringWidth(objLabel.Text, objLabel.Font)
+                    objLabel.Height = MUtilities.GetSingleLineStringHeight(objLabel.Text, objLabel.Font)
                     objLabel.Top = objCell.Top + 2
                     objLabel.Left = objCell.Left + objCell.Width / 2 - objLabel.Width / 2
                     objCell.Labels.Add(objLabel)

@@ -88,6 +88,10 @@ Partial Public Class CCryptogramActivity
                                 Exit For
                             End If
                         Next
+                        If intCounter < 0 Then
+                            intCounter = Math.Max(intStartPoint - 1, 1)
+                            intCounter2 = intStartPoint - intCounter + 1
+                        End If
                         intLineLocation = intCounter
 
                         'Adding the line to array strreturnstrings
@@ -117,6 +121,8 @@ Partial Public Class CCryptogramActivity
 
             'Returning strings
             GetTextLines = strReturnString
+            objGraphics.Dispose()
+            objTempTextbox.Dispose()
 
 
         Catch ex As Exception

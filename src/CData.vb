@@ -81,6 +81,9 @@ Public Class CDataCollection
         MessageBox.Show("Index not valid!")
       Else
         Me.List.RemoveAt(index)
+        For i As Integer = index To Count - 1
+          CType(Me.List(i), CDataItem).Index = i
+        Next
       End If
     Catch exc As Exception
       MExceptionHandler.HandleException(Me.m_strModuleName, exc)

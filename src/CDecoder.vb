@@ -51,6 +51,7 @@ Public Class CDecoder
                 System.Windows.Forms.MessageBox.Show("Index not valid!")
             Else
                 List.RemoveAt(index)
+                ReIndex(index)
             End If
         Catch ex As System.Exception
             HandleException(m_strModuleName, ex)
@@ -74,6 +75,7 @@ Public Class CDecoder
                             ' Removal uses the item's stored Index, not its place in the
                             ' enumeration.
                             List.RemoveAt(i)
+                            ReIndex(i)
                         End If
                         ' Only the first item with a matching key is removed; later duplicates
                         ' stay.
@@ -84,6 +86,13 @@ Public Class CDecoder
         Catch ex As System.Exception
             HandleException(m_strModuleName, ex)
         End Try
+    End Sub
+
+    Private Sub ReIndex(ByVal start As Integer)
+        Dim j As Integer
+        For j = start To Count - 1
+            CType(List.Item(j), CDecoderItem).Index = j
+        Next
     End Sub
 
     Default Public ReadOnly Property Item(ByVal index As Integer) As CDecoderItem

@@ -927,8 +927,8 @@ Imports System.Text.RegularExpressions
                     ' ActivityTextCase, like the answers.
                     LabelTemp.Text = strKey(intLinesAdded)
                     LabelTemp.Text = MUtilities.GetTextCase(LabelTemp.Text, Decoder.DecoderKeyCase)
-                    LabelTemp.Width = MUtilities.GetStringWidth(LabelTemp.Text, Decoder.MyDecoderKeyFont)
-                    LabelTemp.Height = MUtilities.GetSingleLineStringHeight(LabelTemp.Text, Decoder.MyDecoderKeyFont)
+                    LabelTemp.Width = MUtilities.GetStringWidth(LabelTemp.Text, LabelTemp.Font)
+                    LabelTemp.Height = MUtilities.GetSingleLineStringHeight(LabelTemp.Text, LabelTemp.Font)
                     LabelTemp.Top = CellTemp.Top + 2
                     LabelTemp.Left = CellTemp.Left + (CellTemp.Width / 2) - (LabelTemp.Width / 2)
                     CellTemp.Labels.Add(LabelTemp)
@@ -2045,6 +2045,8 @@ Imports System.Text.RegularExpressions
                                 Else
                                     objGraphics.DrawString(LabelTemp.Text, TempFont, TempBrush, sngX1, sngY1, objStringFormat)
                                 End If
+                                TempFont.Dispose()
+                                TempBrush.Dispose()
                             Next
 
                             For Each LineTemp In CellTemp.Lines
@@ -2056,6 +2058,7 @@ Imports System.Text.RegularExpressions
                                     sngY2 = LineTemp.Y2 * sngZoom - intTopOffSet
                                     BorderPen = New Pen(LineTemp.Color, sngPenWidth)
                                     objGraphics.DrawLine(BorderPen, sngX1, sngY1, sngX2, sngY2)
+                                    BorderPen.Dispose()
                                 End If
                             Next
                         End With
@@ -2087,6 +2090,7 @@ Imports System.Text.RegularExpressions
                                     sngY2 = sngY1
                                     BorderPen = New Pen(.Borders.Color, sngPenWidth)
                                     objGraphics.DrawLine(BorderPen, sngX1, sngY1, sngX2, sngY2)
+                                    BorderPen.Dispose()
                                 End If
 
                                 If .Borders.Left Then
@@ -2096,6 +2100,7 @@ Imports System.Text.RegularExpressions
                                     sngY2 = sngY1 + sngHeight
                                     BorderPen = New Pen(.Borders.Color, sngPenWidth)
                                     objGraphics.DrawLine(BorderPen, sngX1, sngY1, sngX2, sngY2)
+                                    BorderPen.Dispose()
                                 End If
 
                                 If .Borders.Right Then
@@ -2103,6 +2108,7 @@ Imports System.Text.RegularExpressions
                                     sngY2 = sngY1 + sngHeight
                                     BorderPen = New Pen(.Borders.Color, sngPenWidth)
                                     objGraphics.DrawLine(BorderPen, sngX2, sngY1, sngX2, sngY2)
+                                    BorderPen.Dispose()
                                 End If
 
                                 If .Borders.Bottom Then
@@ -2110,6 +2116,7 @@ Imports System.Text.RegularExpressions
                                     sngY2 = sngY1 + sngHeight
                                     BorderPen = New Pen(.Borders.Color, sngPenWidth)
                                     objGraphics.DrawLine(BorderPen, sngX1, sngY2, sngX2, sngY2)
+                                    BorderPen.Dispose()
                                 End If
                             End If
 
@@ -2133,6 +2140,8 @@ Imports System.Text.RegularExpressions
                                 Else
                                     objGraphics.DrawString(LabelTemp.Text, TempFont, TempBrush, sngX1, sngY1, objStringFormat)
                                 End If
+                                TempFont.Dispose()
+                                TempBrush.Dispose()
                             Next
 
                             For Each LineTemp In CellTemp.Lines
@@ -2144,6 +2153,7 @@ Imports System.Text.RegularExpressions
                                     sngY2 = LineTemp.Y2 * sngZoom - intTopOffSet
                                     BorderPen = New Pen(LineTemp.Color, sngPenWidth)
                                     objGraphics.DrawLine(BorderPen, sngX1, sngY1, sngX2, sngY2)
+                                    BorderPen.Dispose()
                                 End If
                             Next
                         End With

@@ -38,12 +38,14 @@ Public Class CDecodingProperties
             ' Examples: "250" is stored as "100", "3" as "5" and "abc" as "25". Numbers already in
             ' range keep the text exactly as entered.
             If IsNumeric(Value) Then
-                Dim intActivityMaximumWords As Integer = Integer.Parse(Value)
-                If intActivityMaximumWords > 100 Then 'bug fix 3.1.03
+                Dim dblActivityMaximumWords As Double = CDbl(Value)
+                Dim intActivityMaximumWords As Integer
+                If dblActivityMaximumWords > 100 Then 'bug fix 3.1.03
                     Value = "100"
-                End If
-                If intActivityMaximumWords < 5 Then 'bug fix 3.1.03
+                ElseIf dblActivityMaximumWords < 5 Then 'bug fix 3.1.03
                     Value = "5"
+                ElseIf Not Integer.TryParse(Value, intActivityMaximumWords) Then
+                    Value = CInt(Math.Round(dblActivityMaximumWords)).ToString()
                 End If
             Else
                 Value = "25"

@@ -292,6 +292,7 @@ Public Class CFooter
                     sngLineY2 = Line.Y1 * sngZoom - intTopOffSet
                     Dim linPen As Pen = New Pen(Line.Color, sngLineWidth)
                     objGraphics.DrawLine(linPen, sngLineX1, sngLineY1, sngLineX2, sngLineY2)
+                    linPen.Dispose()
                 End If
 
 
@@ -313,6 +314,8 @@ Public Class CFooter
 
                     Dim objFontBrush As SolidBrush = New SolidBrush(lbl.FontColor)
                     objGraphics.DrawString(lbl.Text, f, objFontBrush, myRectFLabel, objStringFormat)
+                    objFontBrush.Dispose()
+                    f.Dispose()
 
                 Next
             End If

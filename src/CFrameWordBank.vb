@@ -240,6 +240,7 @@ Public Class CFrameWordBank
                     Dim rect As New Rectangle(CInt(sngLeft), CInt(sngTop), CInt(sngWidth), CInt(sngHeight))
                     Dim myPen As New Pen(Table.Borders.Color, sngBorderWidth)
                     objGraphics.DrawRectangle(myPen, rect)
+                    myPen.Dispose()
                 End If
                 Dim objFont As Font
                 Dim brush As SolidBrush
@@ -256,6 +257,8 @@ Public Class CFrameWordBank
                         ' Only the label's top-left corner is used. The text is not clipped to the
                         ' label's width or height.
                         objGraphics.DrawString(Label.Text, objFont, brush, sngLeft, sngTop)
+                        brush.Dispose()
+                        objFont.Dispose()
                     Next
                 Next
             End If

@@ -48,9 +48,9 @@ Public Class CFrameWordsCollection
             If strKey <> Nothing Then
                 For Each thisframeword As CFrameWord In Me
                     If thisframeword.Key = strKey Then
-                        ' Removal uses the stored Index, not the item's current position in the
-                        ' list.
-                        Dim index As Integer = thisframeword.Index
+                        ' Removal uses the item's current position in the list, not the stored
+                        ' Index.
+                        Dim index As Integer = MyBase.List.IndexOf(thisframeword)
                         If index > Count - 1 Or index < 0 Then
                             System.Windows.Forms.MessageBox.Show("Index not valid!")
                         Else
@@ -81,12 +81,12 @@ Public Class CFrameWordsCollection
     Default Public ReadOnly Property Item(ByVal strKey As String) As CFrameWord
         Get
             Try
-                ' A key with no match returns Nothing. The item is fetched again by its stored
-                ' Index.
+                ' A key with no match returns Nothing. The item is fetched again by its current
+                ' position in the list.
                 If strKey <> Nothing Then
                     For Each thisframeword As CFrameWord In Me
                         If thisframeword.Key = strKey Then
-                            Dim index As Integer = thisframeword.Index
+                            Dim index As Integer = MyBase.List.IndexOf(thisframeword)
                             Return CType(MyBase.List.Item(index), CFrameWord)
                         End If
                     Next

@@ -1038,8 +1038,8 @@ Public Class CFrameworkActivity
             If Hints.Hints <> "No Hints" Then
                 If Hints.Hints = "First Letter" Then
                     For Each objCurrentCell In CrosswordTable.Cells
-                        ' "First Letter" marks squares whose identifier label has text.
-                        If objCurrentCell.Labels(0).Text <> String.Empty Then
+                        ' "First Letter" marks squares that start an across or a down word.
+                        If objCurrentCell.Labels(1).Text <> String.Empty AndAlso IsFirstLetter(objCurrentCell) Then
                             objCurrentCell.Labels(1).Hint = True
                         End If
                     Next
@@ -1082,6 +1082,20 @@ Public Class CFrameworkActivity
             MExceptionHandler.HandleException(m_strModuleName, exc)
         End Try
     End Sub
+
+    Private Function HasLetterAt(ByVal intCol As Integer, ByVal intRow As Integer) As Boolean
+        If intCol < 0 OrElse intRow < 0 OrElse intCol >= CrosswordTable.Columns.Count OrElse intRow >= CrosswordTable.Rows.Count Then
+            Return False
+        End If
+        Return CrosswordTable.Cells(intCol + (intRow * CrosswordTable.Columns.Count)).Labels(1).Text <> String.Empty
+    End Function
+
+    Private Function IsFirstLetter(ByVal objCell As CCell) As Boolean
+        Dim intCol As Integer = objCell.ColNumber
+        Dim intRow As Integer = objCell.RowNumber
+        Return (Not HasLetterAt(intCol - 1, intRow) AndAlso HasLetterAt(intCol + 1, intRow)) _
+            OrElse (Not HasLetterAt(intCol, intRow - 1) AndAlso HasLetterAt(intCol, intRow + 1))
+    End Function
 
 #End Region
 
@@ -2714,6 +2728,7 @@ Public Class CFrameworkActivity
                 Dim objRectF1 As New RectangleF(RoundLeftOffSet, RoundTopOffSet, sngWidth, sngHeight)
                 objSolidBrush = New SolidBrush(objCurrentCell.BackColor)
                 objGraphics.FillRectangle(objSolidBrush, objRectF1)
+                objSolidBrush.Dispose()
             Next
 
             For Each objCurrentCell In objTable.Cells
@@ -2732,6 +2747,7 @@ Public Class CFrameworkActivity
                         sngY2 = RoundTopOffSet
                         objPen = New Pen(objCurrentCell.Borders.Color, sngLineWidth)
                         objGraphics.DrawLine(objPen, sngX1, sngY1, sngX2, sngY2)
+                        objPen.Dispose()
                     End If
                     If objCurrentCell.Borders.Left Then
                         sngX1 = RoundLeftOffSet
@@ -2740,6 +2756,7 @@ Public Class CFrameworkActivity
                         sngY2 = RoundTopOffSet + sngHeight
                         objPen = New Pen(objCurrentCell.Borders.Color, sngLineWidth)
                         objGraphics.DrawLine(objPen, sngX1, sngY1, sngX2, sngY2)
+                        objPen.Dispose()
                     End If
                     If objCurrentCell.Borders.Right Then
                         sngX1 = RoundLeftOffSet + sngWidth
@@ -2748,6 +2765,7 @@ Public Class CFrameworkActivity
                         sngY2 = RoundTopOffSet + sngHeight
                         objPen = New Pen(objCurrentCell.Borders.Color, sngLineWidth)
                         objGraphics.DrawLine(objPen, sngX1, sngY1, sngX2, sngY2)
+                        objPen.Dispose()
                     End If
                     If objCurrentCell.Borders.Bottom Then
                         sngX1 = RoundLeftOffSet
@@ -2756,6 +2774,7 @@ Public Class CFrameworkActivity
                         sngY2 = RoundTopOffSet + sngHeight
                         objPen = New Pen(objCurrentCell.Borders.Color, sngLineWidth)
                         objGraphics.DrawLine(objPen, sngX1, sngY1, sngX2, sngY2)
+                        objPen.Dispose()
                     End If
                 End If 'End draw borders
 
@@ -2778,6 +2797,8 @@ Public Class CFrameworkActivity
                         Else
                             objGraphics.DrawString(objCurrentLabel.Text, objFont, objSolidBrush, RoundLeftOffSet, RoundTopOffSet, objStringFormat)
                         End If
+                        objFont.Dispose()
+                        objSolidBrush.Dispose()
                     Next
                 Else
                     For Each objCurrentLabel In objCurrentCell.Labels
@@ -2797,6 +2818,8 @@ Public Class CFrameworkActivity
                             Else
                                 objGraphics.DrawString(objCurrentLabel.AnswerText, objFont, objSolidBrush, RoundLeftOffSet, RoundTopOffSet, objStringFormat)
                             End If
+                            objFont.Dispose()
+                            objSolidBrush.Dispose()
                         Else
                             RoundLeftOffSet = (objCurrentLabel.Left * sngZoom) - intLeftOffSet
                             RoundTopOffSet = (objCurrentLabel.Top * sngZoom) - intTopOffSet
@@ -2813,6 +2836,8 @@ Public Class CFrameworkActivity
                             Else
                                 objGraphics.DrawString(objCurrentLabel.Text, objFont, objSolidBrush, RoundLeftOffSet, RoundTopOffSet, objStringFormat)
                             End If
+                            objFont.Dispose()
+                            objSolidBrush.Dispose()
                         End If
                     Next
                 End If
@@ -2831,6 +2856,7 @@ Public Class CFrameworkActivity
                     If objCurrentRectangle.LineWidth <> 0 Then
                         objPen = New Pen(objCurrentRectangle.Color, sngLineWidth)
                         objGraphics.DrawRectangle(objPen, RoundLeftOffSet, RoundTopOffSet, sngWidth, sngHeight)
+                        objPen.Dispose()
                     End If
                 End If
             Next

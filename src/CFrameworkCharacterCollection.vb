@@ -43,6 +43,7 @@ Public Class CFrameworkCharacterCollection
                 MessageBox.Show("Index not valid!")
             Else
                 List.RemoveAt(index)
+                Reindex(index)
             End If
         Catch ex As Exception
             HandleException(m_strModuleName, ex)
@@ -72,6 +73,7 @@ Public Class CFrameworkCharacterCollection
                             MessageBox.Show("Index not valid!")
                         Else
                             List.RemoveAt(intIndex) ' List is an ArrayList
+                            Reindex(intIndex)
                         End If
                         ' Only the first matching item is removed. Leaving at once also stops
                         ' For Each from carrying on over the list it just changed.
@@ -100,4 +102,10 @@ Public Class CFrameworkCharacterCollection
             End Try
         End Get
     End Property
+    Private Sub Reindex(ByVal intStart As Integer)
+        Dim i As Integer
+        For i = intStart To Count - 1
+            CType(List.Item(i), CFrameworkCharacter).Index = i
+        Next
+    End Sub
 End Class

@@ -65,9 +65,10 @@ Public Property ActivityMaximumWords() As String
         End Get
         Set(ByVal Value As String)
             If IsNumeric(Value) Then
-                ' Text that IsNumeric accepts but that is not a whole number in Integer range,
-                ' such as "12.5", makes Integer.Parse throw.
-                Dim intValue As Integer = Integer.Parse(Value)
+                ' Text that IsNumeric accepts but that is not a whole number, such as "12.5",
+                ' is rounded to a whole number of words.
+                Dim intValue As Integer = CInt(Math.Max(4.0, Math.Min(101.0, CDbl(Value))))
+                Value = intValue.ToString()
                 If intValue > 100 Then Value = "100"
                 If intValue < 5 Then Value = "5"
             Else

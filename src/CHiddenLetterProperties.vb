@@ -16,15 +16,16 @@ Public Class CHiddenLetterProperties : Inherits CPropertiesBase
     End Get
     Set(ByVal Value As String)
       ' Non-numeric text resets to "25". Numeric text is clamped to 5..100, so "250" is stored as
-      ' "100" and "2" as "5". In-range text is stored exactly as typed.
+      ' "100" and "2" as "5". In-range text is stored as a whole number.
       If IsNumeric(Value) Then
-        Dim i As Integer = Integer.Parse(Value)
+        Dim i As Double = CDbl(Value)
         If i > 100 Then
           Value = "100"
         End If
         If i < 5 Then
           Value = "5"
         End If
+        Value = CInt(Value).ToString()
       Else
         Value = "25"
       End If

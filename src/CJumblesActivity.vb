@@ -1831,6 +1831,8 @@ Public Class CJumblesActivity
                         Else
                             objGraphics.DrawString(objLabel.Text, objFont, objBrush, sngLeft, sngTop, objStringFormat)
                         End If
+                        objBrush.Dispose()
+                        objFont.Dispose()
                     Next
 
                     'Draw the activity data cell lines
@@ -1848,6 +1850,7 @@ Public Class CJumblesActivity
 
                         objPen = New Pen(objLine.Color, sngWidth)
                         objGraphics.DrawLine(objPen, sngLeft, sngTop, sngRight, sngBottom)
+                        objPen.Dispose()
                     Next
 
                 Next

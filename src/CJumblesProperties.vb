@@ -28,10 +28,11 @@
                         ' i is parsed once, before either check, so both checks compare the
                         ' original number and at most one applies. Examples: "150" becomes
                         ' "100", "3" becomes "5", "abc" becomes "25". In-range text such as
-                        ' "40" is stored unchanged.
-                        Dim i As Integer = Integer.Parse(value)
+                        ' "40" is stored as a whole number.
+                        Dim i As Double = CDbl(value)
                         If i > 100 Then value = "100"
                         If i < 5 Then value = "5"
+                        value = CInt(value).ToString()
                     Else
                         value = "25"
                     End If

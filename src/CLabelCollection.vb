@@ -46,7 +46,7 @@ Public Class CLabelCollection
       If strKey <> Nothing Then
         For Each objLabel As CLabel In Me
           If objLabel.Key = strKey Then
-            Dim index As Integer = objLabel.Index
+            Dim index As Integer = Me.List.IndexOf(objLabel)
             If index > (Count - 1) Or index < 0 Then
               MessageBox.Show("Index not valid!")
             Else

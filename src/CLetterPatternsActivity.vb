@@ -1080,7 +1080,7 @@ NEXTPASS:
                 End Using
             Catch ex As Exception
                 'File could not be read
-                Exit Try
+                Exit Function
             End Try
 
             Dim objNodeNavigator As XPathNavigator = objDocument.CreateNavigator
@@ -1268,6 +1268,8 @@ NEXTPASS:
                             Else
                                 objGraphics.DrawString(label.Text, objFont, solid, sngLeft, sngTop, objStringFormat)
                             End If
+                            objFont.Dispose()
+                            solid.Dispose()
                         End If
                     Next
 
@@ -1281,6 +1283,7 @@ NEXTPASS:
                             sngTop2 = CSng((line.Y2 * sngZoom) - intTopOffSet)
                             objPen = New Pen(line.Color, sngWidth)
                             objGraphics.DrawLine(objPen, sngLeft, sngTop, sngLeft2, sngTop2)
+                            objPen.Dispose()
                         End If
                     Next
                 Next
@@ -1305,6 +1308,7 @@ NEXTPASS:
                             sngTop3 = sngTop
                             objPen = New Pen(cell.Borders.Color, sngWidth2)
                             objGraphics.DrawLine(objPen, sngLeft2, sngTop2, sngLeft3, sngTop3)
+                            objPen.Dispose()
                         End If
 
                         If cell.Borders.Left = True Then
@@ -1314,6 +1318,7 @@ NEXTPASS:
                             sngTop3 = sngTop2 + sngHeight
                             objPen = New Pen(cell.Borders.Color, sngWidth2)
                             objGraphics.DrawLine(objPen, sngLeft2, sngTop2, sngLeft3, sngTop3)
+                            objPen.Dispose()
                         End If
 
                         If cell.Borders.Right = True Then
@@ -1323,6 +1328,7 @@ NEXTPASS:
                             sngTop3 = sngTop + sngHeight
                             objPen = New Pen(cell.Borders.Color, sngWidth2)
                             objGraphics.DrawLine(objPen, sngLeft2, sngTop2, sngLeft3, sngTop3)
+                            objPen.Dispose()
                         End If
 
                         If cell.Borders.Bottom = True Then
@@ -1332,6 +1338,7 @@ NEXTPASS:
                             sngTop3 = sngTop + sngHeight
                             objPen = New Pen(cell.Borders.Color, sngWidth2)
                             objGraphics.DrawLine(objPen, sngLeft2, sngTop2, sngLeft3, sngTop3)
+                            objPen.Dispose()
                         End If
                     End If
 
@@ -1355,6 +1362,8 @@ NEXTPASS:
                             Else
                                 objGraphics.DrawString(label.Text, objFont, solid, sngLeft, sngTop, objStringFormat)
                             End If
+                            objFont.Dispose()
+                            solid.Dispose()
                         End If
                     Next
 
@@ -1368,6 +1377,7 @@ NEXTPASS:
                             sngTop2 = CSng((line.Y2 * sngZoom) - intTopOffSet)
                             objPen = New Pen(line.Color, sngWidth)
                             objGraphics.DrawLine(objPen, sngLeft, sngTop, sngLeft2, sngTop2)
+                            objPen.Dispose()
                         End If
                     Next
                 Next

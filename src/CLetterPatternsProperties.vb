@@ -48,6 +48,7 @@ Public Class CLetterPatternsProperties
             ' For example, "150" becomes "100", "1" becomes "2" and "abc" becomes "20".
             If IsNumeric(Value) Then
                 Dim m_intValue As Integer = CInt(Value)
+                Value = CStr(m_intValue)
                 If m_intValue > 100 Then
                     Value = "100"
                 End If

@@ -42,7 +42,7 @@ Public Class CLineCollection
       If strKey <> Nothing Then
         For Each objLine As CLine In Me
           If objLine.Key = strKey Then
-            Dim index As Integer = objLine.Index
+            Dim index As Integer = Me.list.IndexOf(objLine)
             If index > (Count - 1) Or index < 0 Then
               MessageBox.Show("Index not valid!")
             Else
@@ -74,9 +74,8 @@ Public Class CLineCollection
         If strKey <> Nothing Then
           For Each objLine As CLine In Me
             If objLine.Key = strKey Then
-              ' Reads the item at its stored Index, so this finds the right line only while that
-              ' Index still matches its list position.
-              Return CType(Me.list(objLine.Index), CLine)
+              ' Returns the matching line itself, whatever its current list position.
+              Return objLine
             End If
           Next
         End If

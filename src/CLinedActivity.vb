@@ -819,7 +819,7 @@ Imports System.Xml
                 characters = New Char() {"-", "'", ".", ",", "’", " "}
                 For i = 0 To ActiveWordList.Count - 1
                     strWord = ActiveWordList.Item(i).Word
-                    Do While strWord.IndexOfAny(characters) > 0
+                    Do While strWord.IndexOfAny(characters) >= 0
                         strWord = strWord.Remove(strWord.IndexOfAny(characters), 1)
                     Loop
                     ActiveWordList.Item(i).Word = strWord
@@ -1379,6 +1379,8 @@ Imports System.Xml
                                 ' not clipped to the label's measured box.
                                 objGraphics.DrawString(newlabel.Text, newfont, newbrush, sngLeft, sngTop, objStringFormat)
                             End If
+                            newfont.Dispose()
+                            newbrush.Dispose()
                         End If
                     Next
                     For Each newline In cell.Lines
@@ -1394,6 +1396,7 @@ Imports System.Xml
                             newpen = New Pen(newline.Color, sngLineWidth)
                             newpen.DashStyle = MUtilities.GetLineStyle(newline.Style)
                             objGraphics.DrawLine(newpen, sngX1, sngY1, sngX2, sngY2)
+                            newpen.Dispose()
                         End If
                     Next
                 Next

@@ -35,10 +35,10 @@ Public Class CLinedProperties
             Return _activityMaximumWords
         End Get
         Set(ByVal value As String)
-            ' IsNumeric is checked first so that text which is not a number never reaches
-            ' Integer.Parse. Text that is not a number falls back to the default of "25".
-            If IsNumeric(value) Then
-                Dim val As Integer = Integer.Parse(value)
+            ' Integer.TryParse is used so that text which is not a whole number never throws.
+            ' Text that is not a whole number falls back to the default of "25".
+            Dim val As Integer
+            If Integer.TryParse(value, val) Then
                 ' Both bounds are tested against the parsed number, so the order of these two
                 ' lines does not matter. For example, "250" is stored as "100" and "3" is
                 ' stored as "5".

@@ -346,6 +346,7 @@ Public Class CMagicSquareWordBank
                     rect = New Rectangle(CInt(left), CInt(Top), CInt(width), CInt(height))
                     ptrPen = New Pen(Table.Borders.Color, linethickness)
                     objGraphics.DrawRectangle(ptrPen, rect)
+                    ptrPen.Dispose()
                 End If
                 For Each CurrentRow In Table.Rows
                     For Each objLabel In CurrentRow.Labels
@@ -360,6 +361,8 @@ Public Class CMagicSquareWordBank
                         ' Text is drawn from the label's top-left point. The label's width and
                         ' height do not bound or clip it.
                         objGraphics.DrawString(objLabel.Text, newfont, newBrush, left, Top)
+                        newBrush.Dispose()
+                        newfont.Dispose()
                     Next
                 Next
             End If
@@ -419,7 +422,7 @@ Public Class CMagicSquareWordBankCollection
 
                     If CurrentWordBank.Key = strKey Then
 
-                        index = CurrentWordBank.Index
+                        index = List.IndexOf(CurrentWordBank)
                         If (index > Count - 1) Or (index < 0) Then
 
                             MessageBox.Show("Index not valid!")

@@ -1224,6 +1224,8 @@ Public Class CMatchingActivity
                             Else
                                 objGraphics.DrawString(MyLabel.Text, MyFont, MyBrush, sngX, sngY, objStringFormat)
                             End If
+                            MyFont.Dispose()
+                            MyBrush.Dispose()
                         End If
                     Next MyLabel
                     For Each MyLine As CLine In MyCell.Lines
@@ -1236,6 +1238,7 @@ Public Class CMatchingActivity
                             sngY2 = MyLine.Y2 * sngZoom - intTopOffSet
                             MyPen = New Pen(MyLine.Color, sngLineWidth)
                             objGraphics.DrawLine(MyPen, sngX1, sngY1, sngX2, sngY2)
+                            MyPen.Dispose()
                         End If
                     Next MyLine
                 Next MyCell

@@ -21,13 +21,14 @@ Public Class CMatchingProperties : Inherits CPropertiesBase
     Set(ByVal Value As String)
 
       ' Nonnumeric input falls back to the default of 25, and numbers are clamped to 5..100, so
-      ' "3" becomes "5" and "250" becomes "100". In-range input is stored as typed.
+      ' "3" becomes "5" and "250" becomes "100". In-range input is stored as a whole number.
       If Microsoft.VisualBasic.IsNumeric(Value) = True Then
 
-        Dim intVal As Integer = Integer.Parse(Value)
+        Dim dblVal As Double = CDbl(Value)
 
-        If intVal > 100 Then Value = "100"
-        If intVal < 5 Then Value = "5"
+        If dblVal > 100 Then Value = "100"
+        If dblVal < 5 Then Value = "5"
+        Value = CInt(Value).ToString()
 
       Else
         Value = "25"

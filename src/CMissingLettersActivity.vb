@@ -1723,6 +1723,8 @@ Imports System.Xml
                             Else
                                 objGraphics.DrawString(objLabel.Text, objFont, objSolidBrush, sngLeft, sngTop, objStringFormat)
                             End If
+                            objSolidBrush.Dispose()
+                            objFont.Dispose()
                         End If
                     Next
 
@@ -1739,6 +1741,7 @@ Imports System.Xml
                             sngHeightA = objLine.Y2 * sngZoom - intTopOffSet
                             objPen = New Pen(objLine.Color, sngWidth)
                             objGraphics.DrawLine(objPen, sngLeftA, sngTopA, sngWidthA, sngHeightA)
+                            objPen.Dispose()
                         End If
                     Next
                 Next

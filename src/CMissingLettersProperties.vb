@@ -38,9 +38,9 @@ Public Class CMissingLettersProperties
         End Get
         Set(ByVal Value As String)
             ' Out-of-range numbers are clamped rather than rejected: "150" is stored as "100", "3"
-            ' as "5". Any non-numeric entry resets to "25".
-            If IsNumeric(Value) Then
-                Dim X As Integer = Integer.Parse(Value)
+            ' as "5". Any entry that is not a whole number resets to "25".
+            Dim X As Integer
+            If Integer.TryParse(Value, X) Then
                 If X > 100 Then Value = "100"
                 If X < 5 Then Value = "5"
             Else

@@ -1607,6 +1607,8 @@ Public Class CMissingWordsActivity
                                 objGraphics.DrawString(lbl.Text, fnt, brush, sngLeftPosition, sngTopPosition, objStringFormat)
 
                             End If
+                            fnt.Dispose()
+                            brush.Dispose()
 
                         End If   'if the cell label is an answer and we are not showing answers
                     Next   'label for each

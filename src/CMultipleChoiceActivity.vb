@@ -1586,6 +1586,8 @@ Public Class CMultipleChoiceActivity
                         Else
                             objGraphics.DrawString(objLabel.Text, objFont, myBrush, sngX, sngY, objStringFormat)
                         End If
+                        myBrush.Dispose()
+                        objFont.Dispose()
 
                     Next
 
@@ -1601,6 +1603,7 @@ Public Class CMultipleChoiceActivity
                             sngY2 = (objLine.Y2 * sngZoom) - intTopOffSet
                             Dim objpen As New Pen(objLine.Color, sngWidth)
                             objGraphics.DrawLine(objpen, sngX1, sngY1, sngX2, sngY2)
+                            objpen.Dispose()
                         End If
 
                     Next

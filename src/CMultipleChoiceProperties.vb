@@ -23,9 +23,10 @@ Public Class CMultipleChoiceProperties
             If IsNumeric(Value) Then
                 ' Out-of-range numbers are clamped, so "150" becomes "100" and "3" becomes
                 ' "5". Non-numeric input falls back to the default "25".
-                Dim iValue As Integer = Integer.Parse(Value)
-                If iValue > 100 Then Value = "100"
-                If iValue < 5 Then Value = "5"
+                Dim dValue As Double = CDbl(Value)
+                If dValue > 100 Then Value = "100"
+                If dValue < 5 Then Value = "5"
+                If dValue >= 5 AndAlso dValue <= 100 Then Value = CInt(dValue).ToString()
             Else : Value = "25"
             End If
             ' The stored text is always the clamped or default value, never the raw input.

@@ -28,6 +28,9 @@ Public Class CPageCollection
                 MessageBox.Show("Index not valid!")
             Else
                 List.RemoveAt(index)
+                For i As Integer = index To Count - 1
+                    CType(List.Item(i), CPage).Index = i
+                Next
             End If
         Catch ex As Exception
             MExceptionHandler.HandleException(m_strModuleName, ex)

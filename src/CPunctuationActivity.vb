@@ -397,6 +397,8 @@ Public Class CPunctuationActivity
             ModifiedTextPages.Add(objModifiedTextPage)
             '----------------
             sngLineHeight = objFont.GetHeight(objGraphics) + CSng(General.LineSpacing)
+            objGraphics.Dispose()
+            objTextBox.Dispose()
             intCurrentLine = 0
             intLastLine = 0
             intLastLineIndex = UBound(strLines, 1)
@@ -533,7 +535,7 @@ Public Class CPunctuationActivity
                 If strCharacter = Chr(13) Then 'Line break detected
                     intLengthToLetter = intPositionOnLine - 1
                     Try
-                        If intLengthToLetter - intLastLength > 1 Then
+                        If intLengthToLetter - intLastLength > 0 Then
                             strTextLine = strLine.Substring(intLastLength, intLengthToLetter)
                         Else
                             strTextLine = String.Empty
@@ -574,9 +576,14 @@ Public Class CPunctuationActivity
                             intLastSpaceIndex -= 1
                         End While
                         intLengthToLetter = intLastSpaceIndex
+                        If intLastSpaceIndex < 0 Then
+                            intLengthToLetter = Math.Max(strLine.Length - 1, 1)
+                            intLetterCount = strLine.Length - intLengthToLetter + 1
+                        End If
                         intTextLineCount += 1
                         ReDim Preserve strLines(intTextLineCount)
-                        ' The emitted line stops before the last space; intLastLength stays 0
+                        ' The emitted line stops before the last space, or before the overflowing
+                        ' character when the line has no space; intLastLength stays 0
                         ' here, so every line starts at the first character of strLine.
                         strLines(intTextLineCount - 1) = strLine.Substring(intLastLength, intLengthToLetter)
                         ' Rewinds so the word cut at the wrap is read again: in "the cat"
@@ -598,6 +605,8 @@ Public Class CPunctuationActivity
                 intPositionOnLine += 1
                 intIndex += 1
             End While
+            objGraphics.Dispose()
+            objTextBox.Dispose()
             Return strLines
         Catch ex As Exception
             MExceptionHandler.HandleException(m_strModuleName, ex)
@@ -1126,6 +1135,8 @@ Public Class CPunctuationActivity
 
                         objGraphics.DrawString(objTextLine.Text, objFont, objBrush, sngLeft, sngTop, objStringFormat)
                     Next
+                    objFont.Dispose()
+                    objBrush.Dispose()
                 End If
             Else
                 If intPageNumber > ModifiedTextPages.Count - 1 Then Exit Sub
@@ -1148,6 +1159,8 @@ Public Class CPunctuationActivity
 
                         objGraphics.DrawString(objTextLine.Text, objFont, objBrush, sngLeft, sngTop, objStringFormat)
                     Next
+                    objFont.Dispose()
+                    objBrush.Dispose()
                 End If
             End If
         Catch ex As Exception

@@ -76,7 +76,7 @@ Public Class CRectangleCollection : Inherits CollectionBase
                 For Each objObject As Object In Me
                     Dim Rectangle As CRectangle = objObject
                     If Rectangle.Key = strKey Then
-                        intIndex = Rectangle.Index
+                        intIndex = List.IndexOf(Rectangle)
                         If (intIndex > (Count - 1) Or intIndex < 0) Then
                             MessageBox.Show("Index not valid!")
                         Else
@@ -111,7 +111,7 @@ Public Class CRectangleCollection : Inherits CollectionBase
                         Dim Rectangle As CRectangle = objObject
                         ' The first match wins. An unknown or empty key returns Nothing.
                         If Rectangle.Key = strKey Then
-                            Return CType(List.Item(Rectangle.Index), CRectangle)
+                            Return Rectangle
                         End If
                     Next
                 End If

@@ -73,9 +73,9 @@ Public Class CRowCollection : Inherits CollectionBase
                 For Each objObject As Object In Me
                     Dim Row As CRow = objObject
                     If Row.Key = strKey Then
-                        intIndex = Row.Index
-                        ' This bounds check matters because an Index can be stale after
-                        ' earlier removals.
+                        intIndex = List.IndexOf(Row)
+                        ' The position is looked up in the list rather than read from the
+                        ' stored Index.
                         If (intIndex > (Count - 1) Or intIndex < 0) Then
                             MessageBox.Show("Index not valid!")
                         Else
@@ -108,9 +108,8 @@ Public Class CRowCollection : Inherits CollectionBase
                     For Each objObject As Object In Me
                         Dim Row As CRow = objObject
                         If Row.Key = strKey Then
-                            ' This reads through the stored Index, so it relies on that Index
-                            ' matching the row's position.
-                            Return CType(List.Item(Row.Index), CRow)
+                            ' The matching row is returned directly, whatever its stored Index.
+                            Return Row
                         End If
                     Next
                 End If

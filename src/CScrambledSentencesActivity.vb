@@ -1266,6 +1266,8 @@ Public Class CScrambledSentencesActivity : Inherits CSentenceActivity
                         Else
                             objGraphics.DrawString(objLabel.Text, objFont, objBrush, sngLeftOffSet, sngTopOffSet, objStringFormat)
                         End If
+                        objFont.Dispose()
+                        objBrush.Dispose()
 
                     Next
 
@@ -1289,6 +1291,7 @@ Public Class CScrambledSentencesActivity : Inherits CSentenceActivity
                                 objPen = New Pen(objLine.Color, UnderlineSize)
 
                                 objGraphics.DrawLine(objPen, sngLeftOffSet, sngTopOffSet, sngX2, sngY2)
+                                objPen.Dispose()
 
                             End If
                         Next objLine

@@ -39,8 +39,8 @@ Public Class CSection : Inherits CShapeBase
     End Sub
 End Class
 ''' <summary>
-''' Index is set when a section is added and is not renumbered by removals, and keyed calls rely
-''' on it.
+''' Index is set when a section is added and is not renumbered by removals, so keyed calls use
+''' the section's current position in the list.
 ''' </summary>
 Public Class CSectionCollection : Inherits CollectionBase
     Private m_strModuleName As String = "CSectionCollection"
@@ -80,7 +80,7 @@ Public Class CSectionCollection : Inherits CollectionBase
                 For Each objObject As Object In Me
                     Dim Section As CSection = objObject
                     If Section.Key = strKey Then
-                        intIndex = Section.Index
+                        intIndex = List.IndexOf(Section)
                         If (intIndex > (Count - 1) Or intIndex < 0) Then
                             MessageBox.Show("Index not valid!")
                         Else
@@ -114,7 +114,7 @@ Public Class CSectionCollection : Inherits CollectionBase
                     For Each objObject As Object In Me
                         Dim Section As CSection = objObject
                         If Section.Key = strKey Then
-                            Return CType(List.Item(Section.Index), CSection)
+                            Return Section
                         End If
                     Next
                 End If

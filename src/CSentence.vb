@@ -84,9 +84,9 @@ Public Class CSentenceCollection : Inherits CollectionBase
                 For Each objObject As Object In Me
                     Dim Sentence As CSentence = objObject
                     If Sentence.Key = strKey Then
-                        ' This uses the stored Index, which removals do not update, so it must
-                        ' still match the sentence's place.
-                        intIndex = Sentence.Index
+                        ' This uses the sentence's current place in the list, not the stored
+                        ' Index, which removals do not update.
+                        intIndex = List.IndexOf(Sentence)
                         If (intIndex > (Count - 1) Or intIndex < 0) Then
                             MessageBox.Show("Index not valid!")
                         Else
@@ -120,7 +120,7 @@ Public Class CSentenceCollection : Inherits CollectionBase
                     For Each objObject As Object In Me
                         Dim Sentence As CSentence = objObject
                         If Sentence.Key = strKey Then
-                            Return CType(List.Item(Sentence.Index), CSentence)
+                            Return Sentence
                         End If
                     Next
                 End If

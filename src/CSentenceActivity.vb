@@ -106,6 +106,7 @@ Public Class CSentenceActivity
                 oDs.ReadXml(e.FilePath)
             Catch ex As Exception
                 MStart.Workspace.Cursor() = Cursors.Default
+                Call MExceptionHandler.HandleException(m_strModuleName, ex)
                 Exit Sub
             End Try
             ' If the XML yields no table, this throws and the outer handler reports it.
@@ -183,7 +184,10 @@ Public Class CSentenceActivity
             Display.picPage.Height = DocumentProperties.BoundsHeight * Zoom
             ' A new bitmap is made on every call. PageGraphics is bound to it, so ReDrawPage draws
             ' onto this same image.
+            Dim oOldImage As Image = Display.picPage.Image
+            If PageGraphics IsNot Nothing Then PageGraphics.Dispose()
             Display.picPage.Image = New Bitmap(Display.picPage.Width, Display.picPage.Height, PixelFormat.Format24bppRgb)
+            If oOldImage IsNot Nothing Then oOldImage.Dispose()
             PageGraphics = Graphics.FromImage(Display.picPage.Image)
             ' Clamps CurrentPage to the last page. Pages must hold at least one page, or the index
             ' becomes -1.

@@ -1961,6 +1961,7 @@ Public Class CSpiralActivity
                         endY = y
                         myPen = New Pen(objCell.Borders.Color, lineWidth)
                         objGraphics.DrawLine(myPen, startX, startY, endX, endY)
+                        myPen.Dispose()
                     End If
 
 
@@ -1972,6 +1973,7 @@ Public Class CSpiralActivity
                         endY = y + height
                         myPen = New Pen(objCell.Borders.Color, lineWidth)
                         objGraphics.DrawLine(myPen, startX, startY, endX, endY)
+                        myPen.Dispose()
                     End If
 
                     ' Draw right border if true.
@@ -1982,6 +1984,7 @@ Public Class CSpiralActivity
                         endY = y + height
                         myPen = New Pen(objCell.Borders.Color, lineWidth)
                         objGraphics.DrawLine(myPen, startX, startY, endX, endY)
+                        myPen.Dispose()
                     End If
 
                     ' Draw bottom border if true.
@@ -1992,6 +1995,7 @@ Public Class CSpiralActivity
                         endY = y + height
                         myPen = New Pen(objCell.Borders.Color, lineWidth)
                         objGraphics.DrawLine(myPen, startX, startY, endX, endY)
+                        myPen.Dispose()
                     End If
 
                 End If
@@ -2018,6 +2022,7 @@ Public Class CSpiralActivity
                             endY = y
                             myPen = New Pen(objLabel.Borders.Color, lineWidth)
                             objGraphics.DrawLine(myPen, startX, startY, endX, endY)
+                            myPen.Dispose()
                         End If
 
                         ' Draw left border if true.
@@ -2028,6 +2033,7 @@ Public Class CSpiralActivity
                             endY = y + height
                             myPen = New Pen(objLabel.Borders.Color, lineWidth)
                             objGraphics.DrawLine(myPen, startX, startY, endX, endY)
+                            myPen.Dispose()
                         End If
 
                         ' Draw right border if true.
@@ -2038,6 +2044,7 @@ Public Class CSpiralActivity
                             endY = y + height
                             myPen = New Pen(objLabel.Borders.Color, lineWidth)
                             objGraphics.DrawLine(myPen, startX, startY, endX, endY)
+                            myPen.Dispose()
                         End If
 
                         ' Draw bottom border if true.
@@ -2048,6 +2055,7 @@ Public Class CSpiralActivity
                             endY = y + height
                             myPen = New Pen(objLabel.Borders.Color, lineWidth)
                             objGraphics.DrawLine(myPen, startX, startY, endX, endY)
+                            myPen.Dispose()
                         End If
 
 
@@ -2072,6 +2080,8 @@ Public Class CSpiralActivity
                         Else
                             objGraphics.DrawString(objLabel.Text, myFont, myAnswerBrush, x, y, objStringFormat)
                         End If
+                        myFont.Dispose()
+                        myAnswerBrush.Dispose()
                     End If
                 Next
             Next

@@ -38,6 +38,9 @@ Public Class CTableCollection
                 System.Windows.Forms.MessageBox.Show("Index not valid!")
             Else
                 MyBase.List.RemoveAt(index)
+                For i As Integer = index To Count - 1
+                    CType(MyBase.List.Item(i), CTable).Index = i
+                Next
             End If
         Catch ex As Exception
             MExceptionHandler.HandleException(m_strModuleName, ex)

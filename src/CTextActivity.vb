@@ -148,7 +148,10 @@ Public Class CTextActivity
             Display.picPage.Width = DocumentProperties.BoundsWidth * Zoom
             Display.picPage.Height = DocumentProperties.BoundsHeight * Zoom
             ' A new bitmap is made on every call. PageGraphics is bound to it for ReDrawPage.
+            Dim imgOld As Image = Display.picPage.Image
             Display.picPage.Image = New Bitmap(Display.picPage.Width, Display.picPage.Height, PixelFormat.Format24bppRgb)
+            If PageGraphics IsNot Nothing Then PageGraphics.Dispose()
+            If imgOld IsNot Nothing Then imgOld.Dispose()
             PageGraphics = Graphics.FromImage(Display.picPage.Image)
             ' Pages must hold at least one page, or the clamped index becomes -1.
             If CurrentPage > Pages.Count - 1 Then CurrentPage = Pages.Count - 1

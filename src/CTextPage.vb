@@ -147,9 +147,9 @@ Public Class CTextLineCollection : Inherits CollectionBase
                 For Each objObject As Object In Me
                     Dim TextLine As CTextLine = objObject
                     If TextLine.Key = strKey Then
-                        ' This removes at the stored Index, not the loop position, so it
-                        ' relies on Index still matching the line's place in the list.
-                        intIndex = TextLine.Index
+                        ' This removes at the line's current place in the list, not at its
+                        ' stored Index.
+                        intIndex = List.IndexOf(TextLine)
                         If (intIndex > (Count - 1) Or intIndex < 0) Then
                             MessageBox.Show("Index not valid!")
                         Else
@@ -187,7 +187,7 @@ Public Class CTextLineCollection : Inherits CollectionBase
                     For Each objObject As Object In Me
                         Dim TextLine As CTextLine = objObject
                         If TextLine.Key = strKey Then
-                            Return CType(List.Item(TextLine.Index), CTextLine)
+                            Return TextLine
                         End If
                     Next
                 End If
@@ -199,7 +199,7 @@ Public Class CTextLineCollection : Inherits CollectionBase
 End Class
 ''' <summary>
 ''' The same rules as the line collection apply to pages: Index is set only on add and is not
-''' renumbered, and keyed calls use the stored Index.
+''' renumbered, and keyed calls use the page's current place in the list.
 ''' </summary>
 Public Class CTextPageCollection : Inherits CollectionBase
     Private m_strModuleName As String = "CTextPageCollection"
@@ -238,9 +238,9 @@ Public Class CTextPageCollection : Inherits CollectionBase
                 For Each objObject As Object In Me
                     Dim TextPage As CTextPage = objObject
                     If TextPage.Key = strKey Then
-                        ' As with lines, removal uses the stored Index and stops at the first
-                        ' matching key.
-                        intIndex = TextPage.Index
+                        ' As with lines, removal uses the current place in the list and stops
+                        ' at the first matching key.
+                        intIndex = List.IndexOf(TextPage)
                         If (intIndex > (Count - 1) Or intIndex < 0) Then
                             MessageBox.Show("Index not valid!")
                         Else
@@ -272,7 +272,7 @@ Public Class CTextPageCollection : Inherits CollectionBase
                     For Each objObject As Object In Me
                         Dim TextPage As CTextPage = objObject
                         If TextPage.Key = strKey Then
-                            Return CType(List.Item(TextPage.Index), CTextPage)
+                            Return TextPage
                         End If
                     Next
                 End If

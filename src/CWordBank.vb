@@ -274,6 +274,7 @@ Public Class CWordBank
                         rectLayoutRectangle = New Rectangle(CInt(sngTableLeft), CInt(sngTableTop), CInt(sngTableWidth), CInt(sngTableHeight))
                         pen = New Pen(Table.Borders.Color, sngBorderWidth)
                         objGraphics.DrawRectangle(pen, rectLayoutRectangle)
+                        pen.Dispose()
 
                     End If
 
@@ -288,9 +289,12 @@ Public Class CWordBank
                             ' Text is drawn from the label's top-left point, so label width and
                             ' height do not clip it.
                             objGraphics.DrawString(objLabel.Text, fntFont, brush, sngLabelLeft, sngLabelTop)
+                            fntFont.Dispose()
+                            brush.Dispose()
                         Next
                     Next
                 End If
+                strFormat.Dispose()
 
             End If
 

@@ -273,6 +273,7 @@ Public Class CWordBank2
                         Dim rect1 As Rectangle = border
                         objPen = New Pen(Table.Borders.Color, sngBorderWidth)
                         objGraphics.DrawRectangle(objPen, rect1)
+                        objPen.Dispose()
                     End If
                     'draw each row
                     For Each objRow In Table.Rows
@@ -290,9 +291,12 @@ Public Class CWordBank2
                             ' Text is placed at the label's top-left point only. Label width and
                             ' height do not clip it.
                             objGraphics.DrawString(strText, objOldFont, solidBrushText, sngLeft, sngTop)
+                            objOldFont.Dispose()
+                            solidBrushText.Dispose()
                         Next
                     Next
                 End If
+                objSF.Dispose()
             End If
         Catch ex As Exception
             HandleException(m_strModuleName, ex)

@@ -1643,6 +1643,7 @@ Public Class CWordLinksActivity
 
                         linePen = New Pen(aLine.Color, lineWidth)
                         objGraphics.DrawLine(linePen, line_x1, line_y1, line_x2, line_y2)
+                        linePen.Dispose()
 
                     End If
 
@@ -1691,6 +1692,8 @@ Public Class CWordLinksActivity
                                 objGraphics.DrawString(aLabel.Text, stringFont, _
                                     newBrush, labelLeft, labelTop, objStringFormat)
                             End If
+                            stringFont.Dispose()
+                            newBrush.Dispose()
 
                         Next
 
@@ -1706,6 +1709,7 @@ Public Class CWordLinksActivity
 
                                 linePen = New Pen(aLine.Color, lineWidth)
                                 objGraphics.DrawLine(linePen, line_x1, line_y1, line_x2, line_y2)
+                                linePen.Dispose()
 
                             End If
 

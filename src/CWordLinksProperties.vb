@@ -33,15 +33,16 @@ Public Class CWordLinksProperties
         Set(ByVal Value As String)
             ' Values outside 5..100 are clamped and anything IsNumeric rejects falls back to the
             ' default, e.g. "250" is stored as "100", "3" as "5" and "abc" as "25". Values inside
-            ' the range are kept as typed.
+            ' the range are stored as whole numbers.
             If IsNumeric(Value) Then
-                Dim nValue As Integer = Integer.Parse(Value)
+                Dim nValue As Double = CDbl(Value)
                 If nValue > 100 Then
                     Value = "100"
                 End If
                 If nValue < 5 Then
                     Value = "5"
                 End If
+                Value = CInt(Value).ToString()
             Else
                 Value = "25"
             End If

@@ -67,6 +67,14 @@ Imports System.ComponentModel
         End Try
     End Sub
 
+    Protected Overrides Sub OnRemoveComplete(ByVal index As Integer, ByVal value As Object)
+        MyBase.OnRemoveComplete(index, value)
+        ' Items after the removed slot move down by one, so their Index follows their position.
+        For i As Integer = index To Count - 1
+            CType(InnerList.Item(i), CWordItem).Index = i
+        Next
+    End Sub
+
     Default Public ReadOnly Property Item(ByVal index As Integer) As CWordItem
         Get
             Try

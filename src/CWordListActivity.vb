@@ -212,7 +212,7 @@ Public Class CWordListActivity
             Dim intLoop2 As Integer = 0
             Dim intMax As Integer
             Dim intNumbers() As Integer
-            Dim intNumTemp() As Integer
+            Dim intNumTemp() As Integer = New Integer() {}
             Dim intNumTotal As Integer = 0
             Dim objRand As CRandomGenerator
             Dim objRandList As CWordList
@@ -240,9 +240,8 @@ Public Class CWordListActivity
             Next
 
             objRand = New CRandomGenerator
-            ' With no selected words this gives an empty array, so intNumTemp is never assigned.
-            ' The following step then raises, the catch block runs, WorkingWordList stays empty
-            ' and the Active flags are left as they were.
+            ' With no selected words this gives an empty array, so intNumTemp stays empty,
+            ' WorkingWordList stays empty and all Active flags are cleared below.
             ReDim intNumbers(objRandList.Count - 1)
             objRand.RandomNumbers(intNumbers)
 
@@ -353,10 +352,14 @@ Public Class CWordListActivity
             If Zoom < 0.3 Then Zoom = 0.5
             Display.picPage.Width = CInt(DocumentProperties.BoundsWidth * Zoom)
             Display.picPage.Height = CInt(DocumentProperties.BoundsHeight * Zoom)
+            Dim objOldImage As System.Drawing.Image = Display.picPage.Image
+            Dim objOldGraphics As Graphics = PageGraphics
             ' The bitmap is 24bpp RGB and has no alpha channel.
             Display.picPage.Image = New Bitmap(Display.picPage.Width, Display.picPage.Height, Imaging.PixelFormat.Format24bppRgb)
             ' PageGraphics is kept so that ReDrawPage can paint onto this same bitmap.
             PageGraphics = Graphics.FromImage(Display.picPage.Image)
+            If objOldGraphics IsNot Nothing Then objOldGraphics.Dispose()
+            If objOldImage IsNot Nothing Then objOldImage.Dispose()
             ' Draw the page
 
             If CurrentPage > Pages.Count - 1 Then

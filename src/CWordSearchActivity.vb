@@ -401,6 +401,9 @@ Public Class CWordSearchActivity
                     ' __________________________________________________________________________________________
                     GetActivityData()
 
+                    ' The overlay is built from the MyGrid that CreateActivityElements just made.
+                    SetGridOverlay()
+
                     ' ** ----------------------------------------------------------------------------------
                     ' ** PROGRESS BAR [70]
                     ' ** ----------------------------------------------------------------------------------
@@ -2333,14 +2336,14 @@ Public Class CWordSearchActivity
                         If blnConcatenate Then ' Remove spaces and special characters
                             objWordItem.Word = WorkingWordList.Item(aintRndNums(i)).Word
                             strAnswer = WorkingWordList.Item(aintRndNums(i)).Word
-                            While strAnswer.IndexOfAny(carrCharsToRemove) > 0
+                            While strAnswer.IndexOfAny(carrCharsToRemove) >= 0
                                 strAnswer = strAnswer.Remove(strAnswer.IndexOfAny(carrCharsToRemove), 1)
                             End While
 
                         Else ' Replace special characters with spaces
                             objWordItem.Word = WorkingWordList.Item(aintRndNums(i)).Word
                             strAnswer = WorkingWordList.Item(aintRndNums(i)).Word
-                            While strAnswer.IndexOfAny(carrCharsToReplace) > 0
+                            While strAnswer.IndexOfAny(carrCharsToReplace) >= 0
                                 strAnswer = strAnswer.Replace(strAnswer.Chars(strAnswer.IndexOfAny(carrCharsToReplace)), " ")
                             End While
                         End If
@@ -2431,7 +2434,7 @@ Public Class CWordSearchActivity
                         Randomize()
 
                         ' Try this thing 17 times
-                        For i = 0 To 16
+                        For i = 0 To 17
                             'If you succeed, mark it succesful and get outta Dodge
                             If blnCompleted Then
                                 ' A success in one try is recorded here, at the start of the
@@ -2446,6 +2449,7 @@ Public Class CWordSearchActivity
                                 Next
                                 Exit For
                             End If
+                            If i = 17 Then Exit For
 
                             ' A direction is drawn afresh for each of the 17 tries. Each try then
                             ' makes up to 21 random row and start picks in that direction.
@@ -3666,6 +3670,7 @@ NextStep:
 
                         objPen = New Pen(objCell.Borders.Color, sngLineWidth)
                         objGraphics.DrawLine(objPen, sngX1, sngY1, sngX2, sngY2)
+                        objPen.Dispose()
 
                     End If
                     If objCell.Borders.Left Then
@@ -3678,6 +3683,7 @@ NextStep:
 
                         objPen = New Pen(objCell.Borders.Color, sngLineWidth)
                         objGraphics.DrawLine(objPen, sngX1, sngY1, sngX2, sngY2)
+                        objPen.Dispose()
 
                     End If
                     If objCell.Borders.Right Then
@@ -3690,6 +3696,7 @@ NextStep:
 
                         objPen = New Pen(objCell.Borders.Color, sngLineWidth)
                         objGraphics.DrawLine(objPen, sngX1, sngY1, sngX2, sngY2)
+                        objPen.Dispose()
 
                     End If
                     If objCell.Borders.Bottom Then
@@ -3702,6 +3709,7 @@ NextStep:
 
                         objPen = New Pen(objCell.Borders.Color, sngLineWidth)
                         objGraphics.DrawLine(objPen, sngX1, sngY1, sngX2, sngY2)
+                        objPen.Dispose()
 
                     End If
 
@@ -3742,6 +3750,8 @@ NextStep:
                     Else
                         objGraphics.DrawString(objLabel.Text, objZoomFont, MyBrush3, sngX, sngY, objStringFormat)
                     End If
+                    objZoomFont.Dispose()
+                    MyBrush3.Dispose()
 
                 Next
 

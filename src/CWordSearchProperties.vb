@@ -22,9 +22,14 @@ Public Class CWordSearchProperties : Inherits CPropertiesBase
             ' IsNumeric decides whether the text is parsed; out-of-range numbers are replaced by
             ' the nearest bound, so "250" is stored as "100" and "2" as "5".
             If IsNumeric(Value) Then
-                Dim iValue As Integer = Integer.Parse(Value)
-                If iValue > 100 Then Value = "100"
-                If iValue < 5 Then Value = "5"
+                Dim dValue As Double = CDbl(Value)
+                If dValue > 100 Then
+                    Value = "100"
+                ElseIf dValue < 5 Then
+                    Value = "5"
+                Else
+                    Value = CInt(dValue).ToString()
+                End If
             Else 'don't allow non-numeric values
                 ' Non-numeric text falls back to "25", the same as the field's default.
                 Value = "25"

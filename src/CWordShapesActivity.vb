@@ -1050,7 +1050,7 @@ PropGridX.PropertyOrderAttribute(2)> _
 
                 strWord = ActiveWordList.Item(intRow).Word
 
-                Do Until strWord.IndexOfAny(strChar) <= 0
+                Do Until strWord.IndexOfAny(strChar) < 0
                     strWord = strWord.Remove(strWord.IndexOfAny(strChar), 1)
                 Loop
                 ' Word keeps the original spelling; only ModifiedWord feeds the boxes.
@@ -1654,6 +1654,7 @@ PropGridX.PropertyOrderAttribute(2)> _
                             sngMSTBorderLineY2 = sngMSTCellColumnTop
                             objMSTPen = New Pen(objMSTLabel.Borders.Color, sngMSTBorderWidth)
                             objGraphics.DrawLine(objMSTPen, sngMSTBorderLineX1, sngMSTBorderLineY1, sngMSTBorderLineX2, sngMSTBorderLineY2)
+                            objMSTPen.Dispose()
                         End If
                         If objMSTLabel.Borders.Left Then
                             sngMSTBorderLineX1 = sngMSTCellColumnLeft
@@ -1662,6 +1663,7 @@ PropGridX.PropertyOrderAttribute(2)> _
                             sngMSTBorderLineY2 = sngMSTCellColumnTop + sngMSTCellColumnHeight
                             objMSTPen = New Pen(objMSTLabel.Borders.Color, sngMSTBorderWidth)
                             objGraphics.DrawLine(objMSTPen, sngMSTBorderLineX1, sngMSTBorderLineY1, sngMSTBorderLineX2, sngMSTBorderLineY2)
+                            objMSTPen.Dispose()
                         End If
                         If objMSTLabel.Borders.Right Then
                             sngMSTBorderLineX1 = sngMSTCellColumnLeft + sngMSTCellColumnWidth
@@ -1670,6 +1672,7 @@ PropGridX.PropertyOrderAttribute(2)> _
                             sngMSTBorderLineY2 = sngMSTCellColumnTop + sngMSTCellColumnHeight
                             objMSTPen = New Pen(objMSTLabel.Borders.Color, sngMSTBorderWidth)
                             objGraphics.DrawLine(objMSTPen, sngMSTBorderLineX1, sngMSTBorderLineY1, sngMSTBorderLineX2, sngMSTBorderLineY2)
+                            objMSTPen.Dispose()
                         End If
                         If objMSTLabel.Borders.Bottom Then
                             sngMSTBorderLineX1 = sngMSTCellColumnLeft
@@ -1678,6 +1681,7 @@ PropGridX.PropertyOrderAttribute(2)> _
                             sngMSTBorderLineY2 = sngMSTCellColumnTop + sngMSTCellColumnHeight
                             objMSTPen = New Pen(objMSTLabel.Borders.Color, sngMSTBorderWidth)
                             objGraphics.DrawLine(objMSTPen, sngMSTBorderLineX1, sngMSTBorderLineY1, sngMSTBorderLineX2, sngMSTBorderLineY2)
+                            objMSTPen.Dispose()
                         End If
                     Next
                     For Each objMSTLabel In objMSTCell.Labels
@@ -1704,6 +1708,8 @@ PropGridX.PropertyOrderAttribute(2)> _
                             Else
                                 objGraphics.DrawString(objMSTLabel.Text, objMSTFont, objMSTBrush, sngMSTCellColumnLeft, sngMSTCellColumnTop, objStringFormat)
                             End If
+                            objMSTFont.Dispose()
+                            objMSTBrush.Dispose()
                         Else
                             If objMSTLabel.Answer Then
                                 sngMSTCellColumnLeft = objMSTLabel.Left * sngZoom - intLeftOffSet

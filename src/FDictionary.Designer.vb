@@ -60,7 +60,7 @@ Partial Class FDictionary
 		'btnHelp
 		'
 		Me.btnHelp.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-		Me.btnHelp.DialogResult = System.Windows.Forms.DialogResult.Cancel
+		Me.btnHelp.DialogResult = System.Windows.Forms.DialogResult.None
 		Me.btnHelp.FlatStyle = System.Windows.Forms.FlatStyle.System
 		Me.btnHelp.Location = New System.Drawing.Point(393, 14)
 		Me.btnHelp.Name = "btnHelp"

@@ -92,7 +92,7 @@ Public Class FDictionary
 			Dim strItem As String = String.Empty
 			Dim astrList(1) As String
 
-			strItem = txtSearch.Text.Trim
+			strItem = txtSearch.Text.Trim.ToLower
 
 			Dim nItem As Integer = FindItem(strItem.ToLower)
 			'reset grid
@@ -279,7 +279,7 @@ Public Class FDictionary
 					' code page.
 					srDictionary = New StreamReader(strFilePath, System.Text.Encoding.Default, True)
 				Catch ex As Exception
-					MessageBox.Show("Dictionary cannot be opened. It may be open in another application.", MStart.Workspace.ApplicationName, MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation)
+					MessageBox.Show("Dictionary cannot be opened. It may be open in another application.", MStart.Workspace.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 					Exit Sub
 				End Try
 

@@ -136,8 +136,9 @@ Public Class FOptions
                     resetFiles = infoReader.GetFiles
                 Catch ex As Exception
 
-                    ' If the folder cannot be listed, the global formatting reset and Close are
-                    ' skipped. The earlier settings are already stored.
+                    ' If the folder cannot be listed, the error is reported and the global formatting
+                    ' reset and Close are skipped. The earlier settings are already stored.
+                    MExceptionHandler.HandleException(Me.Name, ex)
                     Exit Sub
                 End Try
                 Dim resetFile As System.IO.FileInfo
@@ -153,8 +154,8 @@ Public Class FOptions
                             resetFile.Delete()
                         End If
                     Next resetFile
-                Catch
-
+                Catch ex As Exception
+                    MExceptionHandler.HandleException(Me.Name, ex)
                 End Try
                 MGlobalVariables.Global.BlockWorksheetSettingsSave = True
             End If

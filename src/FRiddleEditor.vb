@@ -941,11 +941,10 @@ Public Class FRiddleEditor
                         GridControl1.SelectedRows(0).Remove()
                     End While
 
-
+                    m_blnIsDirty = True
+                    m_btnSave.Enabled = True
                 End If
             End If
-            m_blnIsDirty = True
-            m_btnSave.Enabled = True
 
         Catch exp As Exception
             ' Handle exceptions
@@ -973,11 +972,10 @@ Public Class FRiddleEditor
                         End If
                     Next
 
-
+                    m_blnIsDirty = True
+                    m_btnSave.Enabled = True
                 End If
             End If
-            m_blnIsDirty = True
-            m_btnSave.Enabled = True
 
         Catch exp As Exception
             ' Handle exceptions
@@ -1521,8 +1519,8 @@ Public Class FRiddleEditor
             objOpenFileDialog.Filter = "Quotations and Riddles (*.vqr)|*.vqr"
             If objOpenFileDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
 
-                m_strFilePath = objOpenFileDialog.FileName
-                If m_strFilePath Is Nothing Then Exit Sub
+                strFilePath = objOpenFileDialog.FileName
+                If strFilePath Is Nothing Then Exit Sub
             Else
                 Exit Sub
             End If
@@ -1538,9 +1536,10 @@ Public Class FRiddleEditor
             ' External DTDs and entities are not loaded while the collection is read.
             objReaderSettings.DtdProcessing = DtdProcessing.Ignore
             objReaderSettings.XmlResolver = Nothing
-            Using objReader As XmlReader = XmlReader.Create(m_strFilePath, objReaderSettings)
+            Using objReader As XmlReader = XmlReader.Create(strFilePath, objReaderSettings)
                 objDataSet.ReadXml(objReader)
             End Using
+            m_strFilePath = strFilePath
 
             m_objComboBox.Visible = False
 
@@ -1744,6 +1743,7 @@ Public Class FRiddleEditor
 
             If m_blnCombiningLists = False Then
                 PrepareGridControl()
+                m_strFilePath = String.Empty
 
                 For Each objColumn In objTable.Columns
 

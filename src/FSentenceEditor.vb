@@ -738,10 +738,10 @@ Public Class FSentenceEditor
                     While Me.GridControl1.SelectedRows.Count > 0
                         Me.GridControl1.SelectedRows(0).Remove()
                     End While
+                    m_blnIsDirty = True
+                    m_btnSave.Enabled = True
                 End If
             End If
-            m_blnIsDirty = True
-            m_btnSave.Enabled = True
         Catch ex As Exception
             Call MExceptionHandler.HandleException(Me.Name, ex)
         End Try
@@ -1029,7 +1029,7 @@ Public Class FSentenceEditor
         Try
             ' Write the contents of the Sentence Editor to the file specified by m_strFilePath
 
-            Dim objXmlWriter As System.Xml.XmlTextWriter
+            Dim objXmlWriter As System.Xml.XmlTextWriter = Nothing
             Dim strWord As String
 
             Try
@@ -1086,6 +1086,10 @@ Public Class FSentenceEditor
 
                 Return True
             Catch ex As Exception
+                Try
+                    If Not objXmlWriter Is Nothing Then objXmlWriter.Close()
+                Catch
+                End Try
                 Call MExceptionHandler.HandleException(Me.Name, ex)
             End Try
 
@@ -1228,8 +1232,8 @@ Public Class FSentenceEditor
             objOpenDialog.InitialDirectory = MStart.Workspace.AppSettings.SentenceCollectionsFolder
             objOpenDialog.Filter = "Sentence Collection (*.vsc)|*.vsc"
             If objOpenDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                m_strFilePath = objOpenDialog.FileName
-                If m_strFilePath Is Nothing Then
+                strFilePath = objOpenDialog.FileName
+                If strFilePath Is Nothing Then
                     Exit Sub
                 End If
             Else
@@ -1246,11 +1250,12 @@ Public Class FSentenceEditor
             ' resources.
             objReaderSettings.DtdProcessing = System.Xml.DtdProcessing.Ignore
             objReaderSettings.XmlResolver = Nothing
-            Using objXmlReader As System.Xml.XmlReader = System.Xml.XmlReader.Create(m_strFilePath, objReaderSettings)
+            Using objXmlReader As System.Xml.XmlReader = System.Xml.XmlReader.Create(strFilePath, objReaderSettings)
                 ' ReadXml infers the tables from the file. Tables(0) below is the first inferred
                 ' table, and a file that yields no table falls back to a new, empty table.
                 objDataSet.ReadXml(objXmlReader)
             End Using
+            m_strFilePath = strFilePath
             Me.m_objComboBox.Visible = False
             Call PrepareGridControl()
             Try
@@ -1269,6 +1274,7 @@ Public Class FSentenceEditor
             m_btnSave.Enabled = False
             Me.Cursor = Cursors.Default
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
             Call MExceptionHandler.HandleException(Me.Name, ex)
         End Try
     End Sub
@@ -1439,15 +1445,15 @@ Public Class FSentenceEditor
             Catch ex As Exception
                 'There was a problem reading the file 
                 MessageBox.Show("List cannot be opened.")
-                Call NewGridTable()
+                If Not m_blnCombiningLists Then Call NewGridTable()
                 Exit Sub
             End Try
 
             ' Only single-column collections are accepted. Anything else resets the grid to a new,
-            ' empty table.
+            ' empty table unless a combine is in progress.
             If dt.Columns.Count <> 1 Then
                 MessageBox.Show("List is in wrong format.")
-                Call NewGridTable()
+                If Not m_blnCombiningLists Then Call NewGridTable()
                 Exit Sub
             End If
 

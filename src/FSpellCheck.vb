@@ -28,6 +28,8 @@ Public Class FSpellCheck
     Private objBadWord As BadWord
     Private mstrNewWord As String
     Private mintStartPosition As Integer
+    Private mblnInCheckString As Boolean
+    Private mblnCheckPending As Boolean
 
     ''' <summary>
     ''' Bad word to replacement pairs from Change All. The list lasts for the whole session, so
@@ -481,6 +483,13 @@ Public Class FSpellCheck
 
         Dim objChangeAll As CChangeAll
 
+        If mblnInCheckString Then
+            mblnCheckPending = True
+            Exit Sub
+        End If
+        mblnInCheckString = True
+        Do
+        mblnCheckPending = False
         Try
 
             intLoop = 0
@@ -497,7 +506,7 @@ Public Class FSpellCheck
             'No errors found
             If objBadWord Is Nothing Then
                 ProcessChanges()
-                Exit Sub
+                Exit Try
             End If
 
             ' Pairs recorded by Change All are matched on the exact bad word and applied
@@ -508,9 +517,9 @@ Public Class FSpellCheck
                     txtCheck.SelectionLength = objBadWord.GetWord().Length
                     txtCheck.SelectionColor = Color.Black
                     txtCheck.SelectedText = objChangeAll.NewWord
-                    mintStartPosition = objSpellChecker.currentBadWordStart + mstrNewWord.Length - 1
+                    mintStartPosition = objSpellChecker.currentBadWordStart + objChangeAll.NewWord.Length - 1
                     CheckString()
-                    Return
+                    Exit Try
                 End If
             Next
 
@@ -564,6 +573,8 @@ Public Class FSpellCheck
         Catch ex As Exception
             MExceptionHandler.HandleException(Me.Name, ex)
         End Try
+        Loop While mblnCheckPending
+        mblnInCheckString = False
 
     End Sub
 

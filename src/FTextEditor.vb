@@ -83,8 +83,11 @@ Public Class FTextEditor
             Return
         End Try
 
-        txtText.Text = file.ReadToEnd()
-        file.Close()
+        Try
+            txtText.Text = file.ReadToEnd()
+        Finally
+            file.Close()
+        End Try
         Me.strFileName = strFileName
         MakeCaption()
         txtText.SelectionStart = 0
@@ -99,8 +102,11 @@ Public Class FTextEditor
         Try
             ' The file is overwritten, not appended, and written as UTF-16.
             Dim file As New StreamWriter(strFileName, False, System.Text.Encoding.Unicode)
-            file.Write((txtText.Text))
-            file.Close()
+            Try
+                file.Write((txtText.Text))
+            Finally
+                file.Close()
+            End Try
             ' Modified is only cleared when the write did not throw.
             txtText.Modified = False
         Catch Ex As Exception
@@ -133,7 +139,7 @@ Public Class FTextEditor
                 For Each activity In MStart.Workspace.Activities
                     activity.RefreshDataFiles()
                 Next
-                Return True
+                Return Not txtText.Modified
             Else
                 Return False
             End If

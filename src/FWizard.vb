@@ -726,7 +726,7 @@ Public Class FWizard
                 If strFilenames.Length > 0 Then
                     For i = 0 To strFilenames.Length - 1
                         strFilename = strFilenames(i).ToString
-                        If strProposedName = strFilename Then
+                        If String.Compare(strProposedName, strFilename, True) = 0 Then
                             intCounter = intCounter + 1
                             strProposedName = strSuggestedName.Trim & " " & intCounter
                             ' Setting i to -1 restarts the scan at 0 after the Next increment,
@@ -867,18 +867,21 @@ Public Class FWizard
                         Options.DataFilePath = CType(Me.lstWordListFiles.SelectedItem, String)
                     Else
                         Options.DataFilePath = SaveWordList(Me.txtWordListName.Text.Trim)
+                        If Options.DataFilePath Is Nothing Then Exit Sub
                     End If
                 Case "Sentence"
                     If Me.optSelectSentence.Checked Then
                         Options.DataFilePath = CType(Me.lstSentenceCollections.SelectedItem, String)
                     Else
                         Options.DataFilePath = SaveSentenceCollection(Me.txtSentenceCollectionName.Text.Trim)
+                        If Options.DataFilePath Is Nothing Then Exit Sub
                     End If
                 Case "Text"
                     If Me.optSelectText.Checked Then
                         Options.DataFilePath = CType(Me.lstTextSelections.SelectedItem, String)
                     Else
                         Options.DataFilePath = SaveTextFile(Me.txtTextSelectionName.Text.Trim)
+                        If Options.DataFilePath Is Nothing Then Exit Sub
                     End If
                 Case "Miscellaneous"
             End Select
@@ -1045,7 +1048,7 @@ Public Class FWizard
         End Try
     End Sub
 
-    Private Sub grdSentenceCreate_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub grdSentenceCreate_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles grdSentenceCreate.KeyUp
         Try
             Select Case e.KeyCode
                 Case Keys.Delete

@@ -900,10 +900,10 @@ Public Class FWordListEditor
                     Do While grdWordList.SelectedRows.Count > 0
                         grdWordList.SelectedRows(0).Remove()
                     Loop
+                    m_blnIsDirty = True
+                    m_btnSave.Enabled = True
                 End If
             End If
-            m_blnIsDirty = True
-            m_btnSave.Enabled = True
 
         Catch ex As Exception
             MExceptionHandler.HandleException(Me.Name, ex)
@@ -1323,6 +1323,12 @@ FUNCTION_ERROR:
             MExceptionHandler.HandleException(Me.Name, ex)
 
         Finally
+            If Not objXmlTextWriter Is Nothing Then
+                Try
+                    objXmlTextWriter.Close()
+                Catch
+                End Try
+            End If
             m_blnBlockGridEvents = False
             Cursor.Current = Cursors.Default
 
@@ -1479,8 +1485,8 @@ FUNCTION_ERROR:
             objFileDialog.Filter = "Word List (*.vwl)|*.vwl"
             Dim enuDialogResult As DialogResult = objFileDialog.ShowDialog
             If enuDialogResult = Windows.Forms.DialogResult.OK Then
-                m_strFilePath = objFileDialog.FileName
-                If m_strFilePath Is Nothing Then Exit Sub
+                strPathAndFileName = objFileDialog.FileName
+                If strPathAndFileName Is Nothing Then Exit Sub
             Else
                 Exit Sub
             End If
@@ -1493,13 +1499,13 @@ FUNCTION_ERROR:
             Dim objDataTable As DataTable
 
             Try
-                ReadWordListXml(objDataSet, m_strFilePath)
+                ReadWordListXml(objDataSet, strPathAndFileName)
                 ' Tables(0) is the table the DataSet infers from the repeated Item elements, with
                 ' one column per child element name found. A file with no items yields no table,
                 ' so this line throws and the message below is shown.
                 objDataTable = objDataSet.Tables(0)
             Catch ex As Exception
-                MessageBox.Show("Unable to open " & m_strFilePath & "." & vbCrLf & "It may be corrupt or in the wrong format.", MStart.Workspace.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show("Unable to open " & strPathAndFileName & "." & vbCrLf & "It may be corrupt or in the wrong format.", MStart.Workspace.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Exit Sub
             End Try
 
@@ -1514,7 +1520,7 @@ FUNCTION_ERROR:
                 ' which InsertClue checks for and ResizeGrid's empty Catch absorbs.
                 grdWordList.DataSource = objDataTable.DefaultView
             Catch ex As Exception
-                MessageBox.Show("Unable to open " & m_strFilePath & "." & vbCrLf & "It may be corrupt or in the wrong format.", MStart.Workspace.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show("Unable to open " & strPathAndFileName & "." & vbCrLf & "It may be corrupt or in the wrong format.", MStart.Workspace.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 NewWordList()
                 objDataSet.Dispose()
                 Exit Sub
@@ -1523,6 +1529,7 @@ FUNCTION_ERROR:
                 grdWordList.EndInit()
             End Try
 
+            m_strFilePath = strPathAndFileName
             Call SetRowSelectorWidth()
             grdWordList.Focus()
             m_blnIsDirty = False
@@ -1599,11 +1606,14 @@ FUNCTION_ERROR:
             objDataAdapter.SelectCommand = objCommand
 
             Dim objDataSet As New DataSet("WordList")
-            objDataAdapter.Fill(objDataSet)
-            ' The connection is closed here, but the later Fill calls still work.
-            ' OleDbDataAdapter.Fill opens a closed connection itself and closes it again
-            ' afterwards.
-            objConnection.Close()
+            Try
+                objDataAdapter.Fill(objDataSet)
+            Finally
+                ' The connection is closed here, but the later Fill calls still work.
+                ' OleDbDataAdapter.Fill opens a closed connection itself and closes it again
+                ' afterwards.
+                objConnection.Close()
+            End Try
 
             Dim objDataTable As DataTable = objDataSet.Tables(0)
             Dim intRowCount As Integer = 0
@@ -1771,7 +1781,7 @@ NEXT_LIST:
             End If
 
             'Check for columns.
-            If objDataTable.Columns.Item(0).ColumnName <> "Word" And objDataTable.Columns.Item(1).ColumnName <> "Level" And objDataTable.Columns.Item(2).ColumnName <> "Classification" And objDataTable.Columns.Item(3).ColumnName <> "Clue" Then
+            If objDataTable.Columns.Item(0).ColumnName <> "Word" Or objDataTable.Columns.Item(1).ColumnName <> "Level" Or objDataTable.Columns.Item(2).ColumnName <> "Classification" Or objDataTable.Columns.Item(3).ColumnName <> "Clue" Then
                 MessageBox.Show("Unable to open " & strFileName & "." & vbCrLf & "It may be corrupt or in the wrong format.", MStart.Workspace.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Exit Sub
             End If
@@ -1810,11 +1820,13 @@ NEXT_LIST:
                     Next
                     objXceedDataRow.EndEdit()
                 Next
-                grdWordList.EndInit()
 
             Catch ex As Exception
                 'The current list is corrupt.
                 NewGridTable()
+
+            Finally
+                grdWordList.EndInit()
 
             End Try
 

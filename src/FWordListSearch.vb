@@ -44,6 +44,7 @@ Public Class FWordListSearch
             If result = DialogResult.OK Then
                 strFolder = objFolderDialog.SelectedPath
             Else
+                objFolderDialog.Dispose()
                 Exit Sub
             End If
             objFolderDialog.Dispose()
@@ -231,7 +232,7 @@ Public Class FWordListSearch
                 ' middle like a%b, so that case is shown as a warning instead of an error.
                 foundRows = sourceTable.Select(filter, sortOrder)
             Catch excp As Exception
-                MessageBox.Show("The search pattern " & strWord & " is invalid.", Workspace.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show("The search pattern " & (strWord & " " & strLevel & " " & strClassification).Trim.Replace("  ", " ") & " is invalid.", Workspace.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Exit Sub
             End Try
 

@@ -22,6 +22,7 @@ Public Class BadWordOptions
                 ' becomes the new value.
                 edSvc.ShowDialog(objObject)
                 value = objObject.txtHidden.Text
+                objObject.Dispose()
             End If
             Return value
         Catch ex As Exception
@@ -62,6 +63,7 @@ Public Class TextEditor
                 ' dialog closes.
                 edSvc.ShowDialog(objObject)
                 value = objObject.Instructions
+                objObject.Dispose()
             End If
             Return value
         Catch ex As Exception
@@ -174,6 +176,7 @@ Public Class EditorColor
             objColor = GetColorFromString(strColor)
             objSolidBrush = New SolidBrush(objColor)
             e.Graphics.FillRectangle(objSolidBrush, e.Bounds)
+            objSolidBrush.Dispose()
         Catch ex As Exception
             MExceptionHandler.HandleException(m_strModuleName, ex)
         End Try
@@ -237,6 +240,7 @@ Public Class QuotationSelector
                     Case System.Windows.Forms.DialogResult.OK
                         value = objObject.LabelSelection.Text
                 End Select
+                objObject.Dispose()
             End If
             Return value
         Catch ex As Exception

@@ -52,9 +52,9 @@ Public Class UActivityUI
             ' -17) in rotated space lands 17 px right and 45 px down, and the glyphs extend
             ' leftward into the 17 px wide panel.
             e.Graphics.RotateTransform(90)
-            Dim fnt As New Font(pnlHideRightTitle.Font, FontStyle.Regular)
-            Dim p As New Pen(pnlHideRightTitle.ForeColor)
-            e.Graphics.DrawString("Options", fnt, p.Brush, 45, -17)
+            Using fnt As New Font(pnlHideRightTitle.Font, FontStyle.Regular), br As New SolidBrush(pnlHideRightTitle.ForeColor)
+                e.Graphics.DrawString("Options", fnt, br, 45, -17)
+            End Using
         Catch ex As Exception
             MExceptionHandler.HandleException(Me.Name, ex)
         Finally
@@ -96,6 +96,7 @@ Public Class UActivityUI
             If fo.ShowDialog() = DialogResult.OK Then
                 strFolder = fo.SelectedPath
             Else
+                fo.Dispose()
                 Exit Sub 'user hit cancel
             End If
             fo.Dispose()
@@ -243,11 +244,12 @@ Public Class UActivityUI
             Dim i As Integer
             Dim mstrWord As String = String.Empty
             Dim k As Integer = 1
-            ' Set only while items are added and checked by code, and cleared once the list is
-            ' built.
+            ' Set only while items are added and checked by code, and cleared once adding ends,
+            ' whether or not the list was fully built.
             BlockClickEvents = True
 
             CheckedListBox.BeginUpdate()
+            Try
             For i = 0 To objWordsTable.Rows.Count - 1
                 Dim objRow As DataRow = objWordsTable.Rows(i)
 
@@ -268,8 +270,10 @@ Public Class UActivityUI
                 objWord.Selected = True
                 WordList.Add(objWord)
             Next
-            CheckedListBox.EndUpdate()
-            BlockClickEvents = False
+            Finally
+                CheckedListBox.EndUpdate()
+                BlockClickEvents = False
+            End Try
 
             CheckedListBox.Refresh()
             MUtilities.PauseForEvents(100)
@@ -409,9 +413,10 @@ Public Class UActivityUI
                 Case 2 'editor
                     Try
                         MUtilities.FixFPUa()
-                        Dim fwl As New FWordListEditor
-                        Cursor.Current = Cursors.WaitCursor
-                        fwl.ShowDialog()
+                        Using fwl As New FWordListEditor
+                            Cursor.Current = Cursors.WaitCursor
+                            fwl.ShowDialog()
+                        End Using
                     Catch ex As Exception
                         MExceptionHandler.HandleException(Me.Name, ex)
                     Finally

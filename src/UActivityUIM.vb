@@ -33,10 +33,11 @@ Public Class UActivityUIM
         CatchFontError()
         Try
             e.Graphics.RotateTransform(90)
-            Dim objFont As New Font(pnlHideRightTitle.Font, FontStyle.Regular)
-            ' After the 90-degree rotation, point (45, -17) lands at screen point (17, 45), so the
-            ' word reads downward across the 17-pixel strip.
-            e.Graphics.DrawString("Options", objFont, New Pen(pnlHideRightTitle.ForeColor).Brush, 45, -17)
+            Using objFont As New Font(pnlHideRightTitle.Font, FontStyle.Regular), objBrush As New SolidBrush(pnlHideRightTitle.ForeColor)
+                ' After the 90-degree rotation, point (45, -17) lands at screen point (17, 45), so the
+                ' word reads downward across the 17-pixel strip.
+                e.Graphics.DrawString("Options", objFont, objBrush, 45, -17)
+            End Using
         Catch ex As Exception
             HandleException(Me.Name, ex)
         Finally

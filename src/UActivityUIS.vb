@@ -61,11 +61,15 @@ Public Class UActivityUIS
         Try
             e.Graphics.RotateTransform(90)
             Dim objFont As New Font(pnlHideRightTitle.Font, FontStyle.Regular)
-            Dim myBrush As Brush = New Pen(pnlHideRightTitle.ForeColor).Brush
+            Dim objPen As New Pen(pnlHideRightTitle.ForeColor)
+            Dim myBrush As Brush = objPen.Brush
             ' After the 90-degree rotation, x runs down the strip and negative y runs across it.
             ' So 45 starts the text below the 40-pixel show arrow, and -17 places it inside the
             ' 17-pixel-wide strip.
             e.Graphics.DrawString("Options", objFont, myBrush, 45, -17)
+            myBrush.Dispose()
+            objPen.Dispose()
+            objFont.Dispose()
         Catch ex As Exception
             MExceptionHandler.HandleException(Name, ex)
         Finally
@@ -245,8 +249,8 @@ Public Class UActivityUIS
                 MessageBox.Show("Sentence collection is not available.")
             Else
                 lstSentenceCollections.SetSelected(intEntry, True)
+                SetSentenceCollectionPath()
             End If
-            SetSentenceCollectionPath()
 
         Catch ex As Exception
             MExceptionHandler.HandleException(Me.Name, ex)
@@ -327,6 +331,7 @@ Public Class UActivityUIS
                     Finally
                         ' The cursor is reset whether or not the editor opened.
                         Cursor.Current = Cursors.Default
+                        If Not frm Is Nothing Then frm.Dispose()
                     End Try
             End Select
         Catch ex As Exception

@@ -59,8 +59,9 @@ Partial Public Class UActivityUIT
             ' After a 90 degree turn, (45, -17) maps to 17 px across and 45 px down, so the title
             ' runs downward along the 17 px wide strip.
             e.Graphics.RotateTransform(90)
-            Dim fntFont As New Font(pnlHideRightTitle.Font, FontStyle.Regular)
-            e.Graphics.DrawString("Options", fntFont, New Pen(pnlHideRightTitle.ForeColor).Brush, 45, -17)
+            Using fntFont As New Font(pnlHideRightTitle.Font, FontStyle.Regular), brTitle As New SolidBrush(pnlHideRightTitle.ForeColor)
+                e.Graphics.DrawString("Options", fntFont, brTitle, 45, -17)
+            End Using
         Catch ex As Exception
             MExceptionHandler.HandleException(Me.Name, ex)
         Finally
@@ -193,13 +194,14 @@ Partial Public Class UActivityUIT
             Try
                 filinf = dir.GetFiles()
             Catch Ex
-                ' Returns quietly; the Finally block still restores the cursor.
+                ' Reports the error and returns; the Finally block still restores the cursor.
+                MExceptionHandler.HandleException(Me.Name, Ex)
                 Exit Sub
             End Try
 
             For Each fi In filinf
-                ' The comparison is case-sensitive, so files ending in .TXT are not listed.
-                If fi.Extension = ".txt" Then
+                ' The comparison ignores case, so files ending in .TXT are listed too.
+                If String.Equals(fi.Extension, ".txt", StringComparison.OrdinalIgnoreCase) Then
                     lstTextFiles.Items.Add(fi.Name)
                 End If
             Next
@@ -222,10 +224,9 @@ Partial Public Class UActivityUIT
                 MessageBox.Show("Text file is not available.")
             Else
                 lstTextFiles.SetSelected(iIndex, True)
+                ' Runs only when a match was selected.
+                SetTextFilePath()
             End If
-
-            ' Runs even when nothing matched, so any earlier selection is loaded instead.
-            SetTextFilePath()
         Catch ex As Exception
             MExceptionHandler.HandleException(Me.Name, ex)
         Finally
@@ -320,6 +321,7 @@ Partial Public Class UActivityUIT
                     Finally
                         ' Restored even when the editor fails to open.
                         Cursor.Current = Cursors.Default
+                        If newTextEditor IsNot Nothing Then newTextEditor.Dispose()
                     End Try
             End Select
             Exit Try

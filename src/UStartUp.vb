@@ -115,13 +115,15 @@ Public Class UStartUp
     End Sub
 
     Private Sub lnkLeastYouNeedToKnow_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkLeastYouNeedToKnow.LinkClicked
-        Dim form As FDiagram = New FDiagram
-        form.ShowDialog()
+        Using form As FDiagram = New FDiagram
+            form.ShowDialog()
+        End Using
     End Sub
 
     Private Sub picThumbnailDiagram_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles picThumbnailDiagram.Click
-        Dim form As FDiagram = New FDiagram
-        form.ShowDialog()
+        Using form As FDiagram = New FDiagram
+            form.ShowDialog()
+        End Using
     End Sub
 
     Private Sub picThumbnailTutorial1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles picThumbnailTutorial1.Click

@@ -19,15 +19,16 @@ Imports PropGridX
         Set(ByVal value As String)
             ' Out-of-range numbers are clamped and non-numeric text falls back to the default. For
             ' example, "250" becomes "100", "3" becomes "5", "abc" becomes "25", and "40" is kept
-            ' as typed.
+            ' as a whole number.
             If IsNumeric(value) Then
-                Dim n As Integer = Integer.Parse(value)
+                Dim n As Double = CDbl(value)
                 If n > 100 Then
                     value = "100"
                 End If
                 If n < 5 Then
                     value = "5"
                 End If
+                value = CInt(value).ToString()
             Else
                 value = "25"
             End If

@@ -36,9 +36,10 @@ Public Class CWordShapesProperties
             ' Numbers are clamped to 5-100 and anything non-numeric falls back to 25, as in the
             ' other activities: GetMaximumWords parses this value with Integer.Parse.
             If IsNumeric(Value) Then
-                Dim i As Integer = Integer.Parse(Value)
+                Dim i As Double = CDbl(Value)
                 If i > 100 Then Value = "100"
                 If i < 5 Then Value = "5"
+                Value = CInt(Value).ToString()
             Else
                 Value = "25"
             End If

@@ -1716,10 +1716,8 @@ Imports System.Xml.XPath
 
                         ' Spaces, hyphens, apostrophes, periods, commas and right single quotation
                         ' marks are removed so that a phrase fills consecutive squares, e.g.
-                        ' "ice-cream" becomes "icecream". The test is > 0, so the loop ends as
-                        ' soon as no match is left or the first match is the word's first
-                        ' character.
-                        Do While tempWordListWord.IndexOfAny(punctuation) > 0
+                        ' "ice-cream" becomes "icecream".
+                        Do While tempWordListWord.IndexOfAny(punctuation) >= 0
                             tempWordListWord = tempWordListWord.Remove(tempWordListWord.IndexOfAny(punctuation), 1)
                         Loop
 

@@ -1101,7 +1101,7 @@ Imports System.Text.RegularExpressions
             For intQuestionCounter = 0 To ActiveWordList.Count - 1
                 strQuestionTemp = ActiveWordList.Item(intQuestionCounter).Word
                 'remove seperator characters before codifing
-                Do While strQuestionTemp.IndexOfAny(seperators) > 0
+                Do While strQuestionTemp.IndexOfAny(seperators) >= 0
                     strQuestionTemp = strQuestionTemp.Remove(strQuestionTemp.IndexOfAny(seperators), 1)
                 Loop
                 ActiveWordList.Item(intQuestionCounter).ModifiedWord = strQuestionTemp

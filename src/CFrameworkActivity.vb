@@ -910,7 +910,7 @@ Public Class CFrameworkActivity
                     strModifiedWord = objCurrentWord.Word
                     ' The length is counted after removing separators, so "ice-cream" is
                     ' listed under 8.
-                    Do Until strModifiedWord.IndexOfAny(MyLetters) <= 0
+                    Do Until strModifiedWord.IndexOfAny(MyLetters) < 0
                         strModifiedWord = strModifiedWord.Remove(strModifiedWord.IndexOfAny(MyLetters), 1)
                     Loop
                     If strModifiedWord.Length = intWordLength Then
@@ -1346,9 +1346,8 @@ Public Class CFrameworkActivity
                         strModifiedWord = WorkingWordList(intWordIndex(intWord)).Word
                         ' Removes spaces, hyphens, apostrophes, periods and commas so only
                         ' letters go into squares. Example: "ice-cream" becomes "icecream" (8
-                        ' letters). The loop also stops when the first separator found is at
-                        ' index 0.
-                        Do Until strModifiedWord.IndexOfAny(MyLetters) <= 0
+                        ' letters).
+                        Do Until strModifiedWord.IndexOfAny(MyLetters) < 0
                             strModifiedWord = strModifiedWord.Remove(strModifiedWord.IndexOfAny(MyLetters), 1)
                         Loop
                         objFrameWord.ModifiedWord = strModifiedWord

@@ -3788,6 +3788,7 @@ endcrossword:
                                 YP = y
                                 pen = New Pen(objCell.Borders.Color, i)
                                 objGraphics.DrawLine(pen, startP, YP, endP, YP)
+                                pen.Dispose()
 
                             End If
 
@@ -3798,6 +3799,7 @@ endcrossword:
                                 YP = y
                                 pen = New Pen(objCell.Borders.Color, i)
                                 objGraphics.DrawLine(pen, startP, YP, endP, YP + h)
+                                pen.Dispose()
 
 
                             End If
@@ -3809,6 +3811,7 @@ endcrossword:
                                 YP = y
                                 pen = New Pen(objCell.Borders.Color, i)
                                 objGraphics.DrawLine(pen, startP, YP, endP, YP + h)
+                                pen.Dispose()
 
                             End If
 
@@ -3819,6 +3822,7 @@ endcrossword:
                                 YP = y + h
                                 pen = New Pen(objCell.Borders.Color, i)
                                 objGraphics.DrawLine(pen, startP, YP, endP, YP)
+                                pen.Dispose()
 
 
                             End If
@@ -3930,6 +3934,7 @@ endcrossword:
 
                                 pen = New Pen(rectangle.Color, i)
                                 objGraphics.DrawRectangle(pen, x, y, w, h)
+                                pen.Dispose()
 
                             End If
 

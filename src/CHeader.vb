@@ -211,6 +211,7 @@ Public Class CHeader
                     Dim linPen As Pen = New Pen(Line.Color, Line.Width * sngZoom)
                     objGraphics.DrawLine(linPen, Line.X1 * sngZoom - intLeftOffSet, Line.Y1 * sngZoom - intTopOffSet, _
                                          Line.X2 * sngZoom - intLeftOffSet, Line.Y2 * sngZoom - intTopOffSet)
+                    linPen.Dispose()
                 End If
 
                 For Each lbl As CLabel In Labels
@@ -224,6 +225,8 @@ Public Class CHeader
 
                     Dim objFontBrush As SolidBrush = New SolidBrush(lbl.FontColor)
                     objGraphics.DrawString(lbl.Text, f, objFontBrush, myRectFLabel, objStringFormat)
+                    objFontBrush.Dispose()
+                    f.Dispose()
                 Next
             End If
         Catch ex As Exception

@@ -1731,6 +1731,8 @@ NextWord:
                     SolidBrush = New SolidBrush(objLabel.FontColor)
                     ' Number labels are drawn at a point, not inside a box.
                     objGraphics.DrawString(objLabel.Text, fontCurrent, SolidBrush, sngPosX, sngPosY, objStringFormat)
+                    fontCurrent.Dispose()
+                    SolidBrush.Dispose()
                 Next
 
                 'Draw the dispersed information
@@ -1753,6 +1755,7 @@ NextWord:
                                     sngEndY = sngPosY
                                     objPen = New Pen(objLabel.Borders.Color, CType(dblSpace, Single))
                                     objGraphics.DrawLine(objPen, sngStartX, sngStartY, sngEndX, sngEndY)
+                                    objPen.Dispose()
                                 End If
                                 If objLabel.Borders.Left Then
                                     sngStartX = sngPosX
@@ -1761,6 +1764,7 @@ NextWord:
                                     sngEndY = sngPosY + sngHeight
                                     objPen = New Pen(objLabel.Borders.Color, CType(dblSpace, Single))
                                     objGraphics.DrawLine(objPen, sngStartX, sngStartY, sngEndX, sngEndY)
+                                    objPen.Dispose()
                                 End If
                                 If objLabel.Borders.Right Then
                                     sngStartX = sngPosX + sngWidth
@@ -1769,6 +1773,7 @@ NextWord:
                                     sngEndY = sngPosY + sngHeight
                                     objPen = New Pen(objLabel.Borders.Color, CType(dblSpace, Single))
                                     objGraphics.DrawLine(objPen, sngStartX, sngStartY, sngEndX, sngEndY)
+                                    objPen.Dispose()
                                 End If
                                 If objLabel.Borders.Bottom Then
                                     sngStartX = sngPosX
@@ -1777,6 +1782,7 @@ NextWord:
                                     sngEndY = sngPosY + sngHeight
                                     objPen = New Pen(objLabel.Borders.Color, CType(dblSpace, Single))
                                     objGraphics.DrawLine(objPen, sngStartX, sngStartY, sngEndX, sngEndY)
+                                    objPen.Dispose()
                                 End If
                             End If
                             ' Hidden letters keep their boxes, but their text is drawn only when
@@ -1793,6 +1799,8 @@ NextWord:
                                 objStringFormat.Alignment = objLabel.Format.Alignment
                                 SolidBrush = New SolidBrush(objLabel.FontColor)
                                 objGraphics.DrawString(objLabel.Text, fontCurrent, SolidBrush, drawRect, objStringFormat)
+                                fontCurrent.Dispose()
+                                SolidBrush.Dispose()
                             End If
 
                         Next

@@ -1021,6 +1021,7 @@ Public Class CMagicSquareActivity
                 objPen = New Pen(objCell.Borders.Color, objCell.Borders.Width * sngZoom)
                 objGraphics.DrawRectangle(objPen, objCell.Left * sngZoom - intLeftOffSet, objCell.Top * sngZoom - intTopOffSet, _
                                           objCell.Width * sngZoom, objCell.Height * sngZoom)
+                objPen.Dispose()
                 For Each objLabel As CLabel In objCell.Labels
                     If Not objLabel.Answer Or MGlobalVariables.Global.ShowAnswers Then
                         sngX = objLabel.Left * sngZoom - intLeftOffSet
@@ -1035,6 +1036,8 @@ Public Class CMagicSquareActivity
                         Else
                             objGraphics.DrawString(objLabel.Text, objFont, objBrush, sngX, sngY, objStringFormat)
                         End If
+                        objFont.Dispose()
+                        objBrush.Dispose()
                     End If
                 Next
             Next

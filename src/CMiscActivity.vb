@@ -69,7 +69,10 @@ Public Class CMiscActivity
             Display.picPage.Width = CInt(DocumentProperties.BoundsWidth * Zoom)
             Display.picPage.Height = CInt(DocumentProperties.BoundsHeight * Zoom)
             ' A new bitmap on every call; PageGraphics stays bound to it for ReDrawPage.
+            Dim imgOld As Image = Display.picPage.Image
             Display.picPage.Image = New Bitmap(Display.picPage.Width, Display.picPage.Height, PixelFormat.Format24bppRgb)
+            If PageGraphics IsNot Nothing Then PageGraphics.Dispose()
+            If imgOld IsNot Nothing Then imgOld.Dispose()
             PageGraphics = Graphics.FromImage(Display.picPage.Image)
             If CurrentPage > Pages.Count - 1 Then CurrentPage = Pages.Count - 1
             PageDraw(Pages(CurrentPage), PageGraphics, 0, 0, Zoom, True)

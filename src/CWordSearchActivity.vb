@@ -3586,6 +3586,7 @@ NextStep:
                     ' letters, so the answer marks sit under the letters.
                     Dim objBrush As System.Drawing.SolidBrush = New SolidBrush(objRectangle.BackColor)
                     objGraphics.FillRectangle(objBrush, objPixelRectangle)
+                    objBrush.Dispose()
 
 
                     ' Draw the table borders
@@ -3593,6 +3594,7 @@ NextStep:
                         ' A line width of zero draws only the fill.
                         objPen = New Pen(objRectangle.Color, sngLineWidth)
                         objGraphics.DrawRectangle(objPen, sngRectangleX, sngRectangleY, sngRectangleWidth, sngRectangleHeight)
+                        objPen.Dispose()
                     End If
 
                 End If
@@ -3626,6 +3628,7 @@ NextStep:
                             objCapsule.BezierStart.Point3, objCapsule.BezierStart.Point4)
                         objGraphics.DrawBezier(objPen, objCapsule.BezierEnd.Point1, objCapsule.BezierEnd.Point2, _
                             objCapsule.BezierEnd.Point3, objCapsule.BezierEnd.Point4)
+                        objPen.Dispose()
                     End If
                     If objCapsule.Style = "Lines" Then
                         objCapsule.GetLineDimensions(sngZoom, intLeftOffSet, intTopOffSet)
@@ -3638,6 +3641,7 @@ NextStep:
                         sngY2 = objCapsule.LineC.Y2
                         objPen = New Pen(objCapsule.Color, sngLineWidth)
                         objGraphics.DrawLine(objPen, sngX1, sngY1, sngX2, sngY2)
+                        objPen.Dispose()
                     End If
 
                 Next

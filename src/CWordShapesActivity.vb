@@ -1727,6 +1727,8 @@ PropGridX.PropertyOrderAttribute(2)> _
                                 Else
                                     objGraphics.DrawString(objMSTLabel.AnswerText, objMSTFont, objMSTBrush, sngMSTCellColumnLeft, sngMSTCellColumnTop, objStringFormat)
                                 End If
+                                objMSTFont.Dispose()
+                                objMSTBrush.Dispose()
                             Else
                                 sngMSTCellColumnLeft = objMSTLabel.Left * sngZoom - intLeftOffSet
                                 sngMSTCellColumnTop = objMSTLabel.Top * sngZoom - intTopOffSet
@@ -1743,6 +1745,8 @@ PropGridX.PropertyOrderAttribute(2)> _
                                 Else
                                     objGraphics.DrawString(objMSTLabel.Text, objMSTFont, objMSTBrush, sngMSTCellColumnLeft, sngMSTCellColumnTop, objStringFormat)
                                 End If
+                                objMSTFont.Dispose()
+                                objMSTBrush.Dispose()
                             End If
                         End If
 
@@ -1756,6 +1760,7 @@ PropGridX.PropertyOrderAttribute(2)> _
                             sngMSTBorderLineY2 = objMSTLine.Y2 * sngZoom - intTopOffSet
                             objMSTPen = New Pen(objMSTLine.Color, sngMSTBorderWidth)
                             objGraphics.DrawLine(objMSTPen, sngMSTBorderLineX1, sngMSTBorderLineY1, sngMSTBorderLineX2, sngMSTBorderLineY2)
+                            objMSTPen.Dispose()
                         End If
                     Next
 

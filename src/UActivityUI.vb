@@ -296,10 +296,8 @@ Public Class UActivityUI
                 MessageBox.Show("Wordlist is not available.")
             Else
                 lstWordLists.SetSelected(intIndex, True)
+                SetWordListPath()
             End If
-            ' Runs whether or not name was found, so it loads whatever item is still selected, if
-            ' any.
-            SetWordListPath()
         Catch ex As Exception
             MExceptionHandler.HandleException(Me.Name, ex)
         Finally

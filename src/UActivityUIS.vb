@@ -178,6 +178,7 @@ Public Class UActivityUIS
                     strSelectedPath = .SelectedPath
                 Else
                     ' Cancel leaves the saved folder and the list as they were.
+                    .Dispose()
                     Exit Sub
                 End If
                 .Dispose()

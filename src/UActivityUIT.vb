@@ -170,6 +170,8 @@ Partial Public Class UActivityUIT
                 MStart.Workspace.AppSettings.TextFilesFolder = sPath
                 ShowFiles(sPath)
 
+            Else
+                dlgFolder.Dispose()
             End If
         Catch ex As Exception
             MExceptionHandler.HandleException(Me.Name, ex)

@@ -143,11 +143,12 @@ Public Class UActivityUI
 
                 Dir = New System.IO.DirectoryInfo(strDirectory)
 
-                ' If the folder cannot be read, the list stays empty. The outer Finally still
-                ' restores the cursor.
+                ' If the folder cannot be read, the error is reported and the list stays empty. The
+                ' outer Finally still restores the cursor.
                 Try
                     FileCollection = Dir.GetFiles
                 Catch FNF As Exception
+                    MExceptionHandler.HandleException(Me.Name, FNF)
                     Return
                 End Try
                 For Each file In FileCollection

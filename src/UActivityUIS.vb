@@ -218,8 +218,9 @@ Public Class UActivityUIS
             Try
                 objFiles = objDirectory.GetFiles()
             Catch ex1 As Exception
-                ' An unreadable folder leaves the list empty, and Finally still restores the
-                ' cursor.
+                ' An unreadable folder is reported and leaves the list empty, and Finally still
+                ' restores the cursor.
+                MExceptionHandler.HandleException(Name, ex1)
                 Exit Sub
             End Try
 

@@ -2505,6 +2505,7 @@ Friend Class FWorkspace
         Try
             Dim frmCalendarEditor = New FCalendar
             frmCalendarEditor.ShowDialog()
+            frmCalendarEditor.Dispose()
         Catch ex As Exception
             MExceptionHandler.HandleException(Name, ex)
         End Try
@@ -2514,6 +2515,7 @@ Friend Class FWorkspace
             MUtilities.FixFPUa()
             Dim frmEditor = New FWordListEditor
             frmEditor.ShowDialog()
+            frmEditor.Dispose()
         Catch ex As Exception
             MExceptionHandler.HandleException(Name, ex)
         Finally
@@ -2525,6 +2527,7 @@ Friend Class FWorkspace
             MUtilities.FixFPUa()
             Dim frmEditor = New FRiddleEditor
             frmEditor.ShowDialog()
+            frmEditor.Dispose()
         Catch ex As Exception
             MExceptionHandler.HandleException(Name, ex)
         End Try
@@ -2534,6 +2537,7 @@ Friend Class FWorkspace
             MUtilities.FixFPUa()
             Dim frmEditor = New FSentenceEditor
             frmEditor.ShowDialog()
+            frmEditor.Dispose()
         Catch ex As Exception
             MExceptionHandler.HandleException(Name, ex)
         End Try
@@ -2543,6 +2547,7 @@ Friend Class FWorkspace
             MUtilities.FixFPUa()
             Dim frmEditor = New FTextEditor
             frmEditor.ShowDialog()
+            frmEditor.Dispose()
         Catch ex As Exception
             MExceptionHandler.HandleException(Name, ex)
         End Try
@@ -2551,6 +2556,7 @@ Friend Class FWorkspace
         Try
             Dim objFOptions = New FOptions
             objFOptions.ShowDialog()
+            objFOptions.Dispose()
         Catch ex As Exception
             MExceptionHandler.HandleException(Name, ex)
         End Try
@@ -2655,6 +2661,7 @@ Friend Class FWorkspace
         Try
             Dim objFAbout = New FAbout
             objFAbout.ShowDialog()
+            objFAbout.Dispose()
         Catch ex As Exception
             MExceptionHandler.HandleException(Name, ex)
         End Try

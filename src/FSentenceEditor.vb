@@ -759,10 +759,10 @@ Public Class FSentenceEditor
                             Me.GridControl1.DataRows.Item(drng).Remove()
                         End If
                     Next
+                    m_blnIsDirty = True
+                    m_btnSave.Enabled = True
                 End If
             End If
-            m_blnIsDirty = True
-            m_btnSave.Enabled = True
         Catch ex As Exception
             Call MExceptionHandler.HandleException(Me.Name, ex)
         End Try

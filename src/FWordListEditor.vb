@@ -926,10 +926,10 @@ Public Class FWordListEditor
                     For intRow = grdWordList.DataRows.Count - 1 To 0 Step -1
                         If Not grdWordList.DataRows(intRow).IsSelected Then grdWordList.DataRows(intRow).Remove()
                     Next
+                    m_blnIsDirty = True
+                    m_btnSave.Enabled = True
                 End If
             End If
-            m_blnIsDirty = True
-            m_btnSave.Enabled = True
 
         Catch ex As Exception
             MExceptionHandler.HandleException(Me.Name, ex)

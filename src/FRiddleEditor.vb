@@ -1297,6 +1297,7 @@ Public Class FRiddleEditor
         Dim blnSaved As Boolean
         Dim i As Integer
         Dim objColumn As Xceed.Grid.Column
+        Dim objWriter As XmlTextWriter = Nothing
 
         Try
 
@@ -1308,7 +1309,7 @@ Public Class FRiddleEditor
             m_blnBlockGridEvents = True
 
             ' Writes UTF-16 and overwrites any existing file at the path.
-            Dim objWriter As XmlTextWriter = New XmlTextWriter(m_strFilePath, Encoding.Unicode)
+            objWriter = New XmlTextWriter(m_strFilePath, Encoding.Unicode)
 
             With objWriter
                 .Formatting = Formatting.Indented
@@ -1362,7 +1363,10 @@ Public Class FRiddleEditor
             Return blnSaved
         Catch exp As Exception
             ' Handle exceptions
-
+            Try
+                If Not objWriter Is Nothing Then objWriter.Close()
+            Catch
+            End Try
             MExceptionHandler.HandleException(Me.Name, exp)
         Finally
             m_blnBlockGridEvents = False
@@ -1566,7 +1570,7 @@ Public Class FRiddleEditor
             Me.Cursor = Cursors.Default
         Catch exp As Exception
             ' Handle exceptions
-
+            Me.Cursor = Cursors.Default
             MExceptionHandler.HandleException(Me.Name, exp)
         End Try
     End Sub
@@ -1724,10 +1728,10 @@ Public Class FRiddleEditor
                 End Using
                 objTable = objDataSet.Tables(0)
             Catch exp As Exception
-                ' A file that cannot be read replaces the current grid, including rows combined so
-                ' far, with an empty new table.
+                ' A file that cannot be read replaces the current grid with an empty new table,
+                ' unless a combine is in progress.
                 MessageBox.Show("List cannot be opened.")
-                NewGridTable()
+                If Not m_blnCombiningLists Then NewGridTable()
                 Exit Sub
             End Try
 
@@ -1735,7 +1739,7 @@ Public Class FRiddleEditor
             If objTable.Columns.Count <> 1 Then
 
                 MessageBox.Show("List is in wrong format.")
-                NewGridTable()
+                If Not m_blnCombiningLists Then NewGridTable()
                 Exit Sub
 
             End If

@@ -1462,6 +1462,7 @@ Public Class FSentenceEditor
 
             If Not m_blnCombiningLists Then
                 Call PrepareGridControl()
+                m_strFilePath = String.Empty
                 'Add the columns to the DataSet
                 For Each dc In dt.Columns
                     Me.GridControl1.Columns.Add(New Xceed.Grid.Column(dc.ColumnName, GetType(String)))
@@ -1492,8 +1493,8 @@ Public Class FSentenceEditor
             Call SetRowSelectorWidth()
             Call ResizeGrid()
             Me.GridControl1.Focus()
-            ' m_strFilePath is not changed here. Save therefore writes the merged collection to
-            ' the file that was open before, or asks for a name through Save As when none was set.
+            ' m_strFilePath was cleared by the first combine, so Save asks for a name through
+            ' Save As.
             m_blnIsDirty = True
             Me.m_btnSave.Enabled = True
             Me.Cursor = Cursors.Default

@@ -601,6 +601,10 @@ Public Class FWizard
             workbookFile = Nothing
             Return strFileName
         Catch ex As Exception
+            Try
+                If Not workbookFile Is Nothing Then workbookFile.Close()
+            Catch
+            End Try
             MExceptionHandler.HandleException(Me.Name, ex)
         Finally
 
@@ -663,6 +667,10 @@ Public Class FWizard
             workbookFile.Close()
             Return strFileName
         Catch ex As Exception
+            Try
+                If Not workbookFile Is Nothing Then workbookFile.Close()
+            Catch
+            End Try
             MExceptionHandler.HandleException(Me.Name, ex)
         Finally
 
@@ -698,8 +706,11 @@ Public Class FWizard
             ' has already picked a name not listed in the folder.
             stwWorksheetFile = New StreamWriter(strDocumentPath, False, System.Text.Encoding.Unicode)
             ' The text is saved as typed, with no trimming. An empty box writes an empty file.
-            stwWorksheetFile.Write(Me.txtTextSelection.Text)
-            stwWorksheetFile.Close()
+            Try
+                stwWorksheetFile.Write(Me.txtTextSelection.Text)
+            Finally
+                stwWorksheetFile.Close()
+            End Try
             Return strFileName
         Catch ex As Exception
             MExceptionHandler.HandleException(Me.Name, ex)

@@ -1273,6 +1273,7 @@ Public Class FRiddleEditor
                 m_strFilePath = objSaveFileDialog.FileName
                 If m_strFilePath Is Nothing Then Exit Function
             Else
+                objSaveFileDialog.Dispose()
                 Exit Function
             End If
             objSaveFileDialog.Dispose()
@@ -1526,6 +1527,7 @@ Public Class FRiddleEditor
                 strFilePath = objOpenFileDialog.FileName
                 If strFilePath Is Nothing Then Exit Sub
             Else
+                objOpenFileDialog.Dispose()
                 Exit Sub
             End If
             objOpenFileDialog.Dispose()
@@ -1596,6 +1598,7 @@ Public Class FRiddleEditor
                 strFilePath = objOpenFileDialog.FileName
                 If strFilePath Is Nothing Then Exit Sub
             Else
+                objOpenFileDialog.Dispose()
                 Exit Sub
             End If
             objOpenFileDialog.Dispose()
@@ -1700,6 +1703,7 @@ Public Class FRiddleEditor
                 strFilePath = objOpenFileDialog.FileName
                 If strFilePath Is Nothing Then Exit Sub
             Else
+                objOpenFileDialog.Dispose()
                 Exit Sub
             End If
             objOpenFileDialog.Dispose()

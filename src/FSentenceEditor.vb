@@ -995,6 +995,7 @@ Public Class FSentenceEditor
                             Exit Function
                         End If
                     Else
+                        objSaveDialog.Dispose()
                         Exit Function
                     End If
                     objSaveDialog.Dispose()
@@ -1237,6 +1238,7 @@ Public Class FSentenceEditor
                     Exit Sub
                 End If
             Else
+                objOpenDialog.Dispose()
                 Exit Sub
             End If
             objOpenDialog.Dispose()
@@ -1305,6 +1307,7 @@ Public Class FSentenceEditor
                     Return
                 End If
             Else
+                objOpenDlg.Dispose()
                 Return
             End If
             objOpenDlg.Dispose()
@@ -1421,6 +1424,7 @@ Public Class FSentenceEditor
                     Exit Sub
                 End If
             Else
+                objOpenDlg.Dispose()
                 Exit Sub
             End If
             objOpenDlg.Dispose()

@@ -1488,6 +1488,7 @@ FUNCTION_ERROR:
                 strPathAndFileName = objFileDialog.FileName
                 If strPathAndFileName Is Nothing Then Exit Sub
             Else
+                objFileDialog.Dispose()
                 Exit Sub
             End If
             objFileDialog.Dispose()
@@ -1566,6 +1567,7 @@ FUNCTION_ERROR:
             If enuDialogResult = Windows.Forms.DialogResult.OK Then
                 strDatabasePath = frmOpenFileDialog.FileName
             Else
+                frmOpenFileDialog.Dispose()
                 Exit Sub
             End If
             frmOpenFileDialog.Dispose()
@@ -1579,6 +1581,7 @@ FUNCTION_ERROR:
             If enuDialogResult = Windows.Forms.DialogResult.OK Then
                 strXmlPath = frmFolderBrowserDialog.SelectedPath
             Else
+                frmFolderBrowserDialog.Dispose()
                 Exit Sub
             End If
             frmFolderBrowserDialog.Dispose()
@@ -1756,6 +1759,7 @@ NEXT_LIST:
                 strFileName = objFileDialog.FileName
                 If strFileName Is Nothing Then Exit Sub
             Else
+                objFileDialog.Dispose()
                 Exit Sub
             End If
             objFileDialog.Dispose()
@@ -1886,6 +1890,7 @@ NEXT_LIST:
                 strPathAndFileName = frmOpenFileDialog.FileName
                 If strPathAndFileName Is Nothing Then Exit Sub
             Else
+                frmOpenFileDialog.Dispose()
                 Exit Sub
             End If
             frmOpenFileDialog.Dispose()
@@ -2047,6 +2052,7 @@ NEXT_LIST:
                 strFileName = frmOpenFileDialog.FileName
                 If strFileName Is Nothing Then Exit Sub
             Else
+                frmOpenFileDialog.Dispose()
                 Exit Sub
             End If
             frmOpenFileDialog.Dispose()

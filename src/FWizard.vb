@@ -501,9 +501,8 @@ Public Class FWizard
                 MExceptionHandler.HandleException(Me.Name, ex)
             End Try
             For Each fileInfoData In fileData
-                ' The extension is compared with "=", so a file whose extension differs only
-                ' in case is not listed.
-                If fileInfoData.Extension = strExtension Then
+                ' The extension is compared ignoring case, so "Story.TXT" is listed too.
+                If String.Equals(fileInfoData.Extension, strExtension, StringComparison.OrdinalIgnoreCase) Then
                     ' strFilenames stays Nothing when no file matches, and callers test for
                     ' Nothing before using it.
                     ReDim Preserve strFilenames(intCount)

@@ -101,6 +101,9 @@ Public Class CDataCollection
               MessageBox.Show("Index not valid!")
             Else
               Me.List.RemoveAt(index)
+              For i As Integer = index To Count - 1
+                CType(Me.List(i), CDataItem).Index = i
+              Next
             End If
             Exit For
           End If

@@ -79,7 +79,7 @@ Public Class CLabelCollection
         If strKey <> Nothing Then
           For Each objLabel As CLabel In Me
             If objLabel.Key = strKey Then
-              Return CType(Me.List(objLabel.Index), CLabel)
+              Return objLabel
             End If
           Next
         End If

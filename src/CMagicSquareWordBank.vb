@@ -468,7 +468,7 @@ Public Class CMagicSquareWordBankCollection
 
                         If CurrentWordBank.Key = strKey Then
 
-                            Return CType(List(CurrentWordBank.Index), CMagicSquareWordBank)
+                            Return CurrentWordBank
 
                         End If
 

@@ -58,6 +58,9 @@ Public Class CTableCollection
                             System.Windows.Forms.MessageBox.Show("Index not valid!")
                         Else
                             MyBase.List.RemoveAt(iIndex)
+                            For i As Integer = iIndex To Count - 1
+                                CType(MyBase.List.Item(i), CTable).Index = i
+                            Next
                         End If
                         ' Stops at the first table with this key. Enumeration must not continue
                         ' after RemoveAt changes the list.

@@ -6,25 +6,23 @@ Partial Public Class CCryptogramActivity
     ''' whose script matches it, and anything else is kept in lowercase. Example: an item with key
     ''' "q" and script "e" turns "e" into "Q".
     ''' </summary>
-    Private Sub DecodeText()
+    Private Sub EncodeText()
         Try
             Dim intPointer As Integer = 0
             Dim strText As String = String.Empty
             Dim strBuffer As String = String.Empty
-            Dim strKnewMize As String = MStart.Workspace.AppSettings.LangScript
-            Dim strScripTize As String = String.Empty
+            Dim strLangScript As String = MStart.Workspace.AppSettings.LangScript
             Dim strKey As String = String.Empty
             Dim strScript As String = String.Empty
             Dim objDecoderItem As CDecoderItem
-            Dim objDuplo As CDataCollection = New CDataCollection
             Dim strWorkWith As String = String.Empty
             Dim intLoc As Integer = 0
 
-            'Decoding Text
+            'Encoding Text
             strText = Me.TextBlock.Text
             For intPointer = 0 To strText.Length - 1
                 strWorkWith = strText.Substring(intPointer, 1).ToLower
-                intLoc = strKnewMize.IndexOf(strWorkWith)
+                intLoc = strLangScript.IndexOf(strWorkWith)
                 If Not intLoc = -1 Then
 
                     For Each objDecoderItem In MyDecoder
@@ -60,10 +58,9 @@ Partial Public Class CCryptogramActivity
                 Exit Sub
             End If
 
-            Dim strWordsToComplexBuffer As String = String.Empty
+            Dim strBadWordCrypt As String = String.Empty
             Dim objBadWord As CWordItem
             Dim intCount As Integer = 0
-            Dim intCountWin As Integer = 0
             Dim strCheck As String
             Select Case True
                 ' Select Case True with an empty first case skips the check when the text is
@@ -73,15 +70,15 @@ Partial Public Class CCryptogramActivity
                     strCheck = Me.ModifiedTextBlock.Text
                     For Each objBadWord In MStart.Workspace.AppSettings.BadWordList
                         If Not objBadWord.Word.Trim = String.Empty Then
-                            strWordsToComplexBuffer = MUtilities.SimpleCrypt(objBadWord.Word)
-                            If System.Text.RegularExpressions.Regex.IsMatch(strCheck, strWordsToComplexBuffer, System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
+                            strBadWordCrypt = MUtilities.SimpleCrypt(objBadWord.Word)
+                            If System.Text.RegularExpressions.Regex.IsMatch(strCheck, strBadWordCrypt, System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
                                 intCount += 1
                             End If
                             ' strCheck stays reversed for the next word. Each word is still tested
                             ' in both directions, just starting from the other one.
                             strCheck = MUtilities.ReverseString(strCheck)
 
-                            If System.Text.RegularExpressions.Regex.IsMatch(strCheck, strWordsToComplexBuffer, System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
+                            If System.Text.RegularExpressions.Regex.IsMatch(strCheck, strBadWordCrypt, System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
                                 intCount += 1
                             End If
                         End If
@@ -97,13 +94,13 @@ Partial Public Class CCryptogramActivity
                     strCheck = Decoder.DecoderKey.Replace(",", "")
                     For Each objBadWord In MStart.Workspace.AppSettings.BadWordList
                         If Not objBadWord.Word.Trim = String.Empty Then
-                            strWordsToComplexBuffer = MUtilities.SimpleCrypt(objBadWord.Word)
-                            If System.Text.RegularExpressions.Regex.IsMatch(strCheck, strWordsToComplexBuffer, System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
+                            strBadWordCrypt = MUtilities.SimpleCrypt(objBadWord.Word)
+                            If System.Text.RegularExpressions.Regex.IsMatch(strCheck, strBadWordCrypt, System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
                                 intCount += 1
                             End If
                             strCheck = MUtilities.ReverseString(strCheck)
 
-                            If System.Text.RegularExpressions.Regex.IsMatch(strCheck, strWordsToComplexBuffer, System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
+                            If System.Text.RegularExpressions.Regex.IsMatch(strCheck, strBadWordCrypt, System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
                                 intCount += 1
                             End If
                         End If
@@ -116,13 +113,13 @@ Partial Public Class CCryptogramActivity
                     strCheck = Decoder.DecoderScript.Replace(",", "")
                     For Each objBadWord In MStart.Workspace.AppSettings.BadWordList
                         If Not objBadWord.Word.Trim = String.Empty Then
-                            strWordsToComplexBuffer = MUtilities.SimpleCrypt(objBadWord.Word)
-                            If System.Text.RegularExpressions.Regex.IsMatch(strCheck, strWordsToComplexBuffer, System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
+                            strBadWordCrypt = MUtilities.SimpleCrypt(objBadWord.Word)
+                            If System.Text.RegularExpressions.Regex.IsMatch(strCheck, strBadWordCrypt, System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
                                 intCount += 1
                             End If
                             strCheck = MUtilities.ReverseString(strCheck)
 
-                            If System.Text.RegularExpressions.Regex.IsMatch(strCheck, strWordsToComplexBuffer, System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
+                            If System.Text.RegularExpressions.Regex.IsMatch(strCheck, strBadWordCrypt, System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
                                 intCount += 1
                             End If
                         End If

@@ -118,7 +118,7 @@ Partial Public Class CCryptogramActivity
 
                 LoadDecoder()
                 IncrementProgressBar(1)
-                DecodeText()
+                EncodeText()
 
                 IncrementProgressBar(1)
                 ActivityLayout()
@@ -179,7 +179,7 @@ Partial Public Class CCryptogramActivity
             If Not TextBlock.Text.Trim = String.Empty Then
                 CreateDecoder()
                 IncrementProgressBar(1)
-                DecodeText()
+                EncodeText()
 
                 IncrementProgressBar(1)
                 ActivityLayout()

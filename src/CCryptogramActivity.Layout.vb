@@ -352,7 +352,7 @@ Partial Public Class CCryptogramActivity
 
 
             Dim intFirstFive(5) As Integer
-            Dim intLastTen(10) As Integer
+            Dim intFirstTen(10) As Integer
 
             Dim objRandomGenerator As New CRandomGenerator
             Dim arrintRandomNumbers() As Integer
@@ -368,7 +368,7 @@ Partial Public Class CCryptogramActivity
             Next
             ' Both arrays take the leading values, so the five hints are a subset of the ten.
             For intArrayCount = 0 To 9 Step +1
-                intLastTen(intArrayCount) = If(intArrayCount < intScriptSize, arrintRandomNumbers(intArrayCount), -1)
+                intFirstTen(intArrayCount) = If(intArrayCount < intScriptSize, arrintRandomNumbers(intArrayCount), -1)
             Next
             'CharList: Filling table
             intCellCount = 0
@@ -421,7 +421,7 @@ Partial Public Class CCryptogramActivity
                         Case Is = "10"
                             For intArrayCount = 0 To 9 Step +1
                                 objLabel.Text = strScripts(intCellCount).ToLower
-                                If intCellCount = intLastTen(intArrayCount) Then
+                                If intCellCount = intFirstTen(intArrayCount) Then
                                     objLabel.Answer = False
                                     Exit For
                                 Else

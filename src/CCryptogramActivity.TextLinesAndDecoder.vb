@@ -23,7 +23,6 @@ Partial Public Class CCryptogramActivity
 
             Dim objTempTextbox As New TextBox
             Dim strLine As String = String.Empty
-            Dim objSelector As Integer = 0
             Dim objGraphics As System.Drawing.Graphics
             Dim objSizeF As System.Drawing.SizeF
 
@@ -51,7 +50,7 @@ Partial Public Class CCryptogramActivity
                         intLineCounter += 1
                         ReDim Preserve strReturnString(intLineCounter)
                         strReturnString(intLineCounter - 1) = strLine
-                    Catch ebug As Exception
+                    Catch ex As Exception
 
                     End Try
 
@@ -139,7 +138,7 @@ Partial Public Class CCryptogramActivity
         'sets substitution specifics
         Try
             Dim intPointer As Integer = 0
-            Dim strKnewMize As String = MStart.Workspace.AppSettings.LangScript
+            Dim strLangScript As String = MStart.Workspace.AppSettings.LangScript
             Dim strScriptAsKey As String = String.Empty
             Dim objDecoderItem As CDecoderItem
             MyDecoder.Clear()
@@ -154,14 +153,14 @@ Partial Public Class CCryptogramActivity
 
             'Randomizing letter locations
 
-            ReDim arrintRandomNumbers(strKnewMize.Length - 1)
+            ReDim arrintRandomNumbers(strLangScript.Length - 1)
             objRandomGenerator.RandomNumbers(arrintRandomNumbers)
 
             'code to add key to list after scripting
-            For intPointer = 0 To strKnewMize.Length - 1
+            For intPointer = 0 To strLangScript.Length - 1
                 objDecoderItem = New CDecoderItem
-                objDecoderItem.DKey = strKnewMize.Substring(intPointer, 1)
-                objDecoderItem.DScript = strKnewMize.Substring(arrintRandomNumbers(intPointer), 1)
+                objDecoderItem.DKey = strLangScript.Substring(intPointer, 1)
+                objDecoderItem.DScript = strLangScript.Substring(arrintRandomNumbers(intPointer), 1)
 
                 MyDecoder.Add(objDecoderItem)
             Next
@@ -171,15 +170,15 @@ Partial Public Class CCryptogramActivity
                 ' Example output: key "a,b,c" with script "q,a,m".
                 If intPointer = 0 Then
                     strScriptAsKey = MyDecoder.Item(intPointer).DKey
-                    strKnewMize = MyDecoder.Item(intPointer).DScript
+                    strLangScript = MyDecoder.Item(intPointer).DScript
                 Else
                     strScriptAsKey = strScriptAsKey & "," & MyDecoder.Item(intPointer).DKey
-                    strKnewMize = strKnewMize & "," & MyDecoder.Item(intPointer).DScript
+                    strLangScript = strLangScript & "," & MyDecoder.Item(intPointer).DScript
                 End If
             Next
 
             Decoder.DecoderKey = strScriptAsKey
-            Decoder.DecoderScript = strKnewMize
+            Decoder.DecoderScript = strLangScript
         Catch ex As Exception
             MExceptionHandler.HandleException(m_strModuleName, ex)
         End Try
@@ -192,20 +191,20 @@ Partial Public Class CCryptogramActivity
         'sets substitution specifics
         Try
             Dim intPointer As Integer = 0
-            Dim strKnewMize As String = MStart.Workspace.AppSettings.LangScript
+            Dim strLangScript As String = MStart.Workspace.AppSettings.LangScript
             Dim strScriptAsKey As String = String.Empty
             Dim objDecoderItem As CDecoderItem
 
             'Loading preservedecoder
             strScriptAsKey = Me.Decoder.DecoderKey
-            strKnewMize = Me.Decoder.DecoderScript
+            strLangScript = Me.Decoder.DecoderScript
 
             ' Both comma lists are read character by character, so items pair up by position,
             ' separators included; key and script must be the same length.
-            For intPointer = 0 To strKnewMize.Length - 1
+            For intPointer = 0 To strLangScript.Length - 1
                 objDecoderItem = New CDecoderItem
                 objDecoderItem.DKey = strScriptAsKey.Substring(intPointer, 1)
-                objDecoderItem.DScript = strKnewMize.Substring(intPointer, 1)
+                objDecoderItem.DScript = strLangScript.Substring(intPointer, 1)
 
                 MyDecoder.Add(objDecoderItem)
             Next

@@ -64,9 +64,9 @@ Public Class CDecoder
             ' In Visual Basic an empty string equals Nothing, so both an empty and a missing key
             ' skip the search.
             If strKey <> Nothing Then
-                Dim Enum_Renamed As System.Collections.IEnumerator = GetEnumerator()
-                While Enum_Renamed.MoveNext
-                    DecoderItem = CType(Enum_Renamed.Current, CDecoderItem)
+                Dim objEnumerator As System.Collections.IEnumerator = GetEnumerator()
+                While objEnumerator.MoveNext
+                    DecoderItem = CType(objEnumerator.Current, CDecoderItem)
                     If DecoderItem.Key = strKey Then
                         i = DecoderItem.Index
                         If i > Count - 1 Or i < 0 Then
@@ -110,9 +110,9 @@ Public Class CDecoder
             Try
                 ' Returns Nothing when the key is empty, Nothing or unmatched.
                 If strKey <> Nothing Then
-                    Dim Enum_Renamed As System.Collections.IEnumerator = GetEnumerator()
-                    While Enum_Renamed.MoveNext
-                        Dim DecoderItem As CDecoderItem = CType(Enum_Renamed.Current, CDecoderItem)
+                    Dim objEnumerator As System.Collections.IEnumerator = GetEnumerator()
+                    While objEnumerator.MoveNext
+                        Dim DecoderItem As CDecoderItem = CType(objEnumerator.Current, CDecoderItem)
                         If DecoderItem.Key = strKey Then
                             Item = CType(List.Item(DecoderItem.Index), CDecoderItem)
                             Exit While

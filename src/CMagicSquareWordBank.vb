@@ -321,7 +321,6 @@ Public Class CMagicSquareWordBank
     ByVal intTopOffSet As Integer, ByVal sngZoom As Single)
         Try
             Dim ptrPen As Pen
-            Dim staff As New StringFormat
             Dim CurrentRow As CRow
             Dim objLabel As CLabel
             Dim newfont As Font

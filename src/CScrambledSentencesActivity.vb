@@ -996,7 +996,7 @@ Public Class CScrambledSentencesActivity : Inherits CSentenceActivity
         Dim strActivityFileName As String = String.Empty
         Dim objFile As XPath.XPathDocument
         Dim objDoc As XPath.XPathNavigator
-        Dim strCeltInt As String = String.Empty
+        Dim strCellInt As String = String.Empty
         Dim strLabelInt As String = String.Empty
         Dim itNext, itLabelData As XPath.XPathNodeIterator
         Dim it3rdLevel, it4thLevel As XPath.XPathNodeIterator
@@ -1037,11 +1037,11 @@ Public Class CScrambledSentencesActivity : Inherits CSentenceActivity
                 itLabelData = itNext.Current.SelectChildren(XPath.XPathNodeType.Element)
 
                 While itLabelData.MoveNext()
-                    strCeltInt = itLabelData.Current.Name.ToString
+                    strCellInt = itLabelData.Current.Name.ToString
                     ' Element names are "Cell" plus the cell index, so "Cell12" gives 12. That
                     ' cell must already exist, so BuildActivityDataTable has to run first with the
                     ' same number of sentences that were saved.
-                    objCell = ActivityDataTable.Cells.Item(CInt(strCeltInt.Substring(4)))
+                    objCell = ActivityDataTable.Cells.Item(CInt(strCellInt.Substring(4)))
 
                     it3rdLevel = itLabelData.Current.SelectChildren(XPath.XPathNodeType.Element)
 
@@ -1088,7 +1088,6 @@ Public Class CScrambledSentencesActivity : Inherits CSentenceActivity
             Dim objPage As CPage
 
             Dim strOpening, strClosing As String
-            Dim sunColor As System.Drawing.Color
             Dim i, j As Integer
             Dim objTempSentence As CSentence
 

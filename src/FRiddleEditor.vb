@@ -1120,7 +1120,7 @@ Public Class FRiddleEditor
 
             ' Shown each time an insertion edit begins, subject to ShowTip. The tip form is
             ' disposed whether or not it was shown.
-            Dim frpPopTip As New FPopTips(3, "To add a completed item to the collection, simply press the Enter key on your keyboard. Items can also be edited after they have been added to the collection.")
+            Dim frpPopTip As New FPopTips(BalloonTipType.Riddle, "To add a completed item to the collection, simply press the Enter key on your keyboard. Items can also be edited after they have been added to the collection.")
             If frpPopTip.ShowTip Then
 
                 frpPopTip.ShowDialog()

@@ -1081,7 +1081,7 @@ Public Class FWordListEditor
             ' again.
             m_btnAddItem.Enabled = True
 
-            Dim objPopTips As New FPopTips(1, "To add a completed word item to the word list, simply press the Enter key on your keyboard. Word items can also be edited after they have been added to the word list.")
+            Dim objPopTips As New FPopTips(BalloonTipType.WordList, "To add a completed word item to the word list, simply press the Enter key on your keyboard. Word items can also be edited after they have been added to the word list.")
             If objPopTips.ShowTip Then
                 objPopTips.ShowDialog()
             End If

@@ -39,8 +39,8 @@ Partial Public Class CCryptogramActivity
                     sngFontSize = objPage.Font.Size * sngZoom
                     objFont = New System.Drawing.Font(objPage.Font.Name, sngFontSize, objPage.Font.Style)
                     ' Near alignment is used because each line is drawn from its top-left point.
-                    objStringFormat.LineAlignment = CType(System.Drawing.StringAlignment.Near, System.Drawing.StringAlignment)
-                    objStringFormat.Alignment = CType(System.Drawing.StringAlignment.Near, System.Drawing.StringAlignment)
+                    objStringFormat.LineAlignment = System.Drawing.StringAlignment.Near
+                    objStringFormat.Alignment = System.Drawing.StringAlignment.Near
                     objBrush = New System.Drawing.SolidBrush(objPage.FontColor)
 
                     For Each objLine In objPage.TextLines
@@ -65,8 +65,8 @@ Partial Public Class CCryptogramActivity
                     sngHeight = objPage.Height * sngZoom
                     sngFontSize = objPage.Font.Size * sngZoom
                     objFont = New System.Drawing.Font(objPage.Font.Name, sngFontSize, objPage.Font.Style)
-                    objStringFormat.LineAlignment = CType(System.Drawing.StringAlignment.Near, System.Drawing.StringAlignment)
-                    objStringFormat.Alignment = CType(System.Drawing.StringAlignment.Near, System.Drawing.StringAlignment)
+                    objStringFormat.LineAlignment = System.Drawing.StringAlignment.Near
+                    objStringFormat.Alignment = System.Drawing.StringAlignment.Near
                     objBrush = New System.Drawing.SolidBrush(objPage.FontColor)
 
                     For Each objLine In objPage.TextLines
@@ -79,7 +79,7 @@ Partial Public Class CCryptogramActivity
             End If
             '-------------------------------------------------------------------------------
             'Decoder
-            If intPageNumber = 0 And CStr(Decoder.DecoderVisible) = "Yes" Then
+            If intPageNumber = 0 And Decoder.DecoderVisible = "Yes" Then
                 Dim objRow As CRow
                 Dim objCell As CCell
                 Dim objLabel As CLabel

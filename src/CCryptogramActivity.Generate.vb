@@ -97,8 +97,7 @@ Partial Public Class CCryptogramActivity
     ''' </summary>
     Public Overrides Sub GenerateFromFile()
         Try
-            Dim onwait As System.Windows.Forms.Cursor = System.Windows.Forms.Cursors.WaitCursor
-            System.Windows.Forms.Cursor.Current = onwait
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             System.Windows.Forms.Cursor.Show()
             MStart.Workspace.MyProgressBar.Minimum = 1
             MStart.Workspace.MyProgressBar.Maximum = 9
@@ -158,8 +157,7 @@ Partial Public Class CCryptogramActivity
     ''' </summary>
     Public Overrides Sub Generate()
         Try
-            Dim onwait As System.Windows.Forms.Cursor = System.Windows.Forms.Cursors.WaitCursor
-            System.Windows.Forms.Cursor.Current = onwait
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             System.Windows.Forms.Cursor.Show()
             MStart.Workspace.MyProgressBar.Minimum = 1
             MStart.Workspace.MyProgressBar.Maximum = 9
@@ -219,8 +217,7 @@ Partial Public Class CCryptogramActivity
     ''' </summary>
     Public Overrides Sub Refresh()
         Try
-            Dim onwait As System.Windows.Forms.Cursor = System.Windows.Forms.Cursors.WaitCursor
-            System.Windows.Forms.Cursor.Current = onwait
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             System.Windows.Forms.Cursor.Show()
             MStart.Workspace.MyProgressBar.Minimum = 1
             MStart.Workspace.MyProgressBar.Maximum = 5

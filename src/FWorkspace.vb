@@ -1501,7 +1501,7 @@ Friend Class FWorkspace
             objMenuBar.WrapItemsDock = True
             objMenuBar.DisplayMoreItemsOnMenu = True
             DotNetBarManager.Bars.Add(objMenuBar)
-            objMenuBar.DockSide = CType(DevComponents.DotNetBar.eDockSide.Top, DevComponents.DotNetBar.eDockSide)
+            objMenuBar.DockSide = DevComponents.DotNetBar.eDockSide.Top
             'Add all Items
             'Add File item
             subitem = New DevComponents.DotNetBar.ButtonItem("btnFile", "&File")
@@ -1786,7 +1786,7 @@ Friend Class FWorkspace
             bar.DisplayMoreItemsOnMenu = True
             bar.TabStop = False
             DotNetBarManager.Bars.Add(bar)
-            bar.DockSide = CType(DevComponents.DotNetBar.eDockSide.Top, DevComponents.DotNetBar.eDockSide)
+            bar.DockSide = DevComponents.DotNetBar.eDockSide.Top
 
             ' On a screen 800 px wide or narrower, a first run with no settings file starts with
             ' small icons. Otherwise the saved preference always applies.
@@ -1995,7 +1995,7 @@ Friend Class FWorkspace
             objStatusBar.WrapItemsDock = True
             objStatusBar.GrabHandleStyle = DevComponents.DotNetBar.eGrabHandleStyle.ResizeHandle
             DotNetBarManager.Bars.Add(objStatusBar)
-            objStatusBar.DockSide = CType(DevComponents.DotNetBar.eDockSide.Bottom, DevComponents.DotNetBar.eDockSide)
+            objStatusBar.DockSide = DevComponents.DotNetBar.eDockSide.Bottom
 
             ' Add all Items
             ' Add labels/progress bar

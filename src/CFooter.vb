@@ -302,8 +302,7 @@ Public Class CFooter
                     sngWidth = lbl.Width * sngZoom
                     sngHeight = lbl.Height * sngZoom
 
-                    Dim myRectF2 As New RectangleF(sngLeft, sngTop, sngWidth, sngHeight)
-                    Dim myRectFLabel As RectangleF = myRectF2
+                    Dim myRectFLabel As New RectangleF(sngLeft, sngTop, sngWidth, sngHeight)
                     ' The font size scales with the zoom so text keeps its proportion to the
                     ' scaled rectangles.
                     Dim f As New Font(lbl.Font.Name, lbl.Font.Size * sngZoom, lbl.Font.Style)

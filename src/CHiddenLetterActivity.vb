@@ -1789,8 +1789,7 @@ NextWord:
                             ' answers are shown.
                             If objLabel.Answer And Not MGlobalVariables.Global.ShowAnswers Then
                             Else
-                                Dim rectF1 As New RectangleF(sngPosX, sngPosY, sngWidth, sngHeight)
-                                Dim drawRect As RectangleF = rectF1
+                                Dim drawRect As New RectangleF(sngPosX, sngPosY, sngWidth, sngHeight)
 
                                 fontCurrent = New Font(objLabel.Font.Name, objLabel.Font.Size * sngZoom, objLabel.Font.Style)
 

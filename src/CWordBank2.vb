@@ -269,8 +269,7 @@ Public Class CWordBank2
                         sngHeight = (Table.Height * sngZoom)
                         ' CInt rounds to the nearest integer, with halves going to even, so the
                         ' border can sit up to half a pixel off the scaled table.
-                        Dim border As New Rectangle(CInt(sngLeft), CInt(sngTop), CInt(sngWidth), CInt(sngHeight))
-                        Dim rect1 As Rectangle = border
+                        Dim rect1 As New Rectangle(CInt(sngLeft), CInt(sngTop), CInt(sngWidth), CInt(sngHeight))
                         objPen = New Pen(Table.Borders.Color, sngBorderWidth)
                         objGraphics.DrawRectangle(objPen, rect1)
                         objPen.Dispose()

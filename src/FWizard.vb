@@ -269,7 +269,6 @@ Public Class FWizard
     End Sub
 
     Protected Overrides Sub OnBackClick(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
-        Dim strWorksheetType As String
         Try
             Select Case Me.WizardControl.SelectedIndex
                 Case 0
@@ -308,8 +307,7 @@ Public Class FWizard
                 ' to 11, so it goes back to 1.
                 Case 11 'Worksheet Options
                     e.Cancel = True
-                    strWorksheetType = m_strWorksheetType
-                    Select Case strWorksheetType
+                    Select Case m_strWorksheetType
                         Case "Word List"
                             e.Cancel = True
                             If Me.optSelectWordList.Checked Then
@@ -342,7 +340,6 @@ Public Class FWizard
     End Sub
 
     Protected Overrides Sub OnNextClick(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
-        Dim strWorksheetType As String
         Try
             Select Case Me.WizardControl.SelectedIndex
                 Case 0
@@ -355,8 +352,7 @@ Public Class FWizard
                     ' built in SetupActivitiesTreeView. Page indexes follow the order in
                     ' WizardPages.AddRange: 2 WordListChoice, 5 SentenceChoice, 8 TextChoice,
                     ' 11 WorksheetOptions.
-                    strWorksheetType = m_strWorksheetType
-                    Select Case strWorksheetType
+                    Select Case m_strWorksheetType
                         Case "Word List"
                             Me.WizardControl.SelectedIndex = 2
                         Case "Sentence"
@@ -867,8 +863,7 @@ Public Class FWizard
     Protected Overrides Sub OnFinishClick(ByVal sender As Object, ByVal e As EventArgs)
         Try
             Cursor.Current = Cursors.WaitCursor
-            Dim strWorksheetType As String = m_strWorksheetType
-            Select Case strWorksheetType
+            Select Case m_strWorksheetType
                 Case "Word List"
                     ' For a selected file, DataFilePath is the list entry, which is the file
                     ' name without extension. For a new file it is the name returned by the

@@ -242,6 +242,11 @@ Public Class EditorTests
                      End Sub)
         m_program.Click("btnGenerate")
         Assert.Equal({"apple", "cherry"}, m_program.Ui(Function() objActivity.WorkingWordList.Cast(Of CWordItem).Select(Function(w) w.Word).OrderBy(Function(w) w).ToArray))
+        ' With no word checked, Generate leaves no word active and reports no error.
+        m_program.Ui(Sub() ClickButton(objPanel.tbrWords, 1))
+        m_program.Click("btnGenerate")
+        Assert.Empty(m_program.Ui(Function() objActivity.WordList.Cast(Of CWordItem).Where(Function(w) w.Active).ToArray))
+        Assert.Empty(m_program.TakeErrors())
         m_program.Ui(Sub() ClickButton(objPanel.tbrWords, 0))
         m_program.Click("btnGenerate")
         Assert.Equal(4, m_program.Ui(Function() objActivity.WorkingWordList.Count))
@@ -280,6 +285,7 @@ Public Class EditorTests
     Public Sub TextAndSentencePanelsLoadTheirFilesAndOpenTheirEditors()
         Dim strFolder As String = Folder("texts")
         File.WriteAllText(Path.Combine(strFolder, "Story.txt"), "The quick brown fox jumps over the lazy dog. The dog sleeps in the warm sun all day long.")
+        File.WriteAllText(Path.Combine(strFolder, "Verse.TXT"), "Roses are red.")
         File.WriteAllText(Path.Combine(strFolder, "Daily.vsc"), "<?xml version=""1.0""?><Sentences xmlns=""Brightpath Learning""><Item>The cat sat on the mat today.</Item><Item>We walked to the big park.</Item></Sentences>")
         Dim objCloze As CTextActivity = CType(OpenWorksheet("Cloze"), CTextActivity)
         Dim objText As UActivityUIT = objCloze.Display
@@ -290,6 +296,15 @@ Public Class EditorTests
                          objText.lstTextFiles.SelectedIndex = 0
                          Raise(objText.lstTextFiles, "OnDoubleClick", EventArgs.Empty)
                      End Sub)
+        Assert.Contains("quick brown fox", m_program.Ui(Function() objCloze.TextBlock.Text))
+        Assert.Equal({"Story.txt", "Verse.TXT"}, m_program.Ui(Function() objText.lstTextFiles.Items.Cast(Of String).ToArray))
+        ' A name not in the list is reported and loads nothing.
+        m_program.Messages.Clear()
+        m_program.Ui(Sub()
+                         objText.RefreshFiles()
+                         objText.SelectDataFile("No Such Text")
+                     End Sub)
+        Assert.True(WaitMessage("Text file is not available"))
         Assert.Contains("quick brown fox", m_program.Ui(Function() objCloze.TextBlock.Text))
         Dim frmText As FTextEditor = OpenEditor(Of FTextEditor)(Sub() ClickButton(objText.tbrTextFiles, 2))
         CloseEditor(frmText)
@@ -303,6 +318,13 @@ Public Class EditorTests
                          objSentences.lstSentenceCollections.SelectedIndex = 0
                          Raise(objSentences.lstSentenceCollections, "OnKeyPress", New KeyPressEventArgs(ChrW(Keys.Enter)))
                      End Sub)
+        Assert.Equal(2, m_program.Ui(Function() objMissing.SentenceCollection.Count))
+        m_program.Messages.Clear()
+        m_program.Ui(Sub()
+                         objSentences.RefreshFiles()
+                         objSentences.SelectDataFile("No Such Collection")
+                     End Sub)
+        Assert.True(WaitMessage("Sentence collection is not available"))
         Assert.Equal(2, m_program.Ui(Function() objMissing.SentenceCollection.Count))
         Dim frmSentences As FSentenceEditor = OpenEditor(Of FSentenceEditor)(Sub() ClickButton(objSentences.tbrSentenceCollections, 2))
         CloseEditor(frmSentences)
@@ -654,6 +676,20 @@ Public Class EditorTests
         Press(frm, "btnCombineLists")
         Assert.True(WaitMessage("List cannot be opened"))
 
+        ' The unreadable file leaves the rows combined so far, and they are saved under a new name
+        ' rather than over the file they were combined from.
+        Assert.Equal("The sun rises in the east.; Rain falls from the clouds.; The sun rises in the east.; Rain falls from the clouds.", Cells(grid))
+        Dim strCombined As String = Path.Combine(strFolder, "Combined" & strExtension)
+        AnswerDialog(strCombined)
+        Press(frm, "btnSave")
+        Thread.Sleep(800)
+        objSaved = New DataSet
+        objSaved.ReadXml(strFile)
+        Assert.Equal(2, objSaved.Tables(0).Rows.Count)
+        objSaved = New DataSet
+        objSaved.ReadXml(strCombined)
+        Assert.Equal(4, objSaved.Tables(0).Rows.Count)
+
         CloseEditor(frm)
         Assert.Empty(m_program.TakeErrors())
     End Sub
@@ -709,4 +745,50 @@ Public Class EditorTests
         CloseEditor(frm)
         Assert.Empty(m_program.TakeErrors())
     End Sub
+
+    ''' <summary>A list that fails to open is not where the next Save writes the rows already typed.</summary>
+    <Fact>
+    Public Sub WordListEditorSaveAfterAFailedOpenDoesNotOverwriteTheFailedFile()
+        Dim strFolder As String = Folder("failedopen")
+        Dim strBad As String = Path.Combine(strFolder, "Notes.vwl")
+        File.WriteAllText(strBad, "just some notes, not a list")
+        Dim frm As FWordListEditor = OpenWordListEditor(strFolder)
+        TypeRow(frm, frm.grdWordList, "tiger", "2", "noun", "a big striped cat")
+        m_program.Answer = "No"
+        m_program.Messages.Clear()
+        AnswerDialog(strBad)
+        Press(frm, "btnEditWordList")
+        Assert.True(WaitMessage("Unable to open"))
+        m_program.Answer = "OK"
+        Dim strKept As String = Path.Combine(strFolder, "Kept.vwl")
+        AnswerDialog(strKept)
+        Press(frm, "btnSave")
+        Thread.Sleep(1000)
+        Assert.Equal("just some notes, not a list", File.ReadAllText(strBad))
+        Assert.True(File.Exists(strKept))
+        CloseEditor(frm)
+        Assert.Empty(m_program.TakeErrors())
+    End Sub
+
+    ''' <summary>A text whose save fails on closing keeps the editor open with the text.</summary>
+    <Fact>
+    Public Sub TextEditorStaysOpenWhenTheSaveOnClosingFails()
+        Dim strFolder As String = Folder("textfail")
+        m_program.Ui(Sub() MStart.Workspace.AppSettings.TextFilesFolder = strFolder)
+        Dim frm As FTextEditor = OpenEditor(Of FTextEditor)(Sub() ProgramFixture.FindItem(MStart.Workspace, "btnTextEditor").PerformClick())
+        m_program.Ui(Sub()
+                         frm.txtText.Text = "Owls hunt at night."
+                         frm.txtText.Modified = True
+                     End Sub)
+        m_program.Answer = "Yes"
+        AnswerDialog(Path.Combine(strFolder, "missing", "Owls.txt"))
+        Later(Sub() frm.Close())
+        Thread.Sleep(3000)
+        m_program.Answer = "OK"
+        Assert.True(m_program.Ui(Function() Not frm.IsDisposed AndAlso frm.Visible))
+        Assert.Equal("Owls hunt at night.", m_program.Ui(Function() frm.txtText.Text))
+        m_program.TakeErrors()
+        CloseEditor(frm)
+    End Sub
+
 End Class

@@ -195,6 +195,13 @@ Public Class ProgramFixture
         Ui(Sub() FindItem(MStart.Workspace, strName).PerformClick())
     End Sub
 
+    ''' <summary>File > Close on the active worksheet without saving it, so tabs do not pile up.</summary>
+    Public Sub CloseWorksheet()
+        Answer = "No"
+        Click("btnClose")
+        Answer = "OK"
+    End Sub
+
     Public Shared Function FindItem(ByVal frm As Form, ByVal strName As String) As ToolStripItem
         For Each objStrip As ToolStrip In AllControls(frm).OfType(Of ToolStrip)()
             Dim objItem As ToolStripItem = FindItem(objStrip.Items, strName)

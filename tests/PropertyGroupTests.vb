@@ -58,6 +58,23 @@ Public Class PropertyGroupTests
     End Sub
 
     ''' <summary>
+    ''' A number with a fraction, or too large for a whole number, is stored by every kind as a
+    ''' whole number in 5..100, which GetMaximumWords reads back with Integer.Parse.
+    ''' </summary>
+    <Theory>
+    <InlineData("12.5")>
+    <InlineData("99999999999")>
+    Public Sub MaximumWordsOfEveryKindIsStoredAsAWholeNumber(ByVal strValue As String)
+        For Each objType As Type In GetType(CPropertiesBase).Assembly.GetTypes()
+            Dim objProperty As PropertyInfo = objType.GetProperty("ActivityMaximumWords")
+            If objProperty Is Nothing Then Continue For
+            Dim objGroup As Object = Activator.CreateInstance(objType)
+            objProperty.SetValue(objGroup, strValue)
+            Assert.InRange(Integer.Parse(CStr(objProperty.GetValue(objGroup))), 5, 100)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' A pick list that left out a property's default would show a value the drop-down cannot
     ''' offer again.
     ''' </summary>

@@ -266,6 +266,14 @@ Public Class WorksheetKindsATests
         Assert.Equal(colPlaced.OrderBy(Function(s) s), Upper(objFramework.FramewordsBank.Cast(Of CWordItem).Select(Function(w) w.Word) _
                                                              .Where(Function(s) s.Trim <> String.Empty AndAlso Not s.Contains(" "))).OrderBy(Function(s) s))
         AssertAnswersShowAndHide()
+        ' The "First Letter" hint marks the squares that start a word across or down.
+        m_program.Ui(Sub() objFramework.Hints.Hints = "First Letter")
+        Dim colLetters As Dictionary(Of Point, String) = Letters(objFramework.CrosswordTable)
+        Dim colFirst As IEnumerable(Of Point) = colLetters.Keys.Where(Function(pt) _
+            (Not colLetters.ContainsKey(New Point(pt.X - 1, pt.Y)) AndAlso colLetters.ContainsKey(New Point(pt.X + 1, pt.Y))) OrElse _
+            (Not colLetters.ContainsKey(New Point(pt.X, pt.Y - 1)) AndAlso colLetters.ContainsKey(New Point(pt.X, pt.Y + 1))))
+        Assert.Equal(colFirst.OrderBy(Function(pt) pt.X * 100 + pt.Y), objFramework.CrosswordTable.Cells.Cast(Of CCell).Where(Function(c) c.Labels(1).Hint) _
+                                                                         .Select(Function(c) New Point(c.ColNumber, c.RowNumber)).OrderBy(Function(pt) pt.X * 100 + pt.Y))
         Assert.Empty(m_program.TakeErrors())
     End Sub
 
@@ -294,6 +302,71 @@ Public Class WorksheetKindsATests
             Next
         Next
         AssertAnswersShowAndHide()
+        Assert.Empty(m_program.TakeErrors())
+    End Sub
+
+    ''' <summary>A word that starts with a mark goes onto the sheet without its marks.</summary>
+    <Theory>
+    <InlineData("Alphabet Soup")>
+    <InlineData("Crossword")>
+    <InlineData("Framework")>
+    <InlineData("Lined")>
+    Public Sub AWordThatStartsWithAMarkLosesItsMarks(ByVal strKind As String)
+        WriteWordList("Leading Marks", "'twas", "it was", "-ing", "an ending", "rain", "water", "snow", "cold", "wind", "air")
+        OpenFromTree(strKind)
+        PickWordList("Leading Marks")
+        Dim colText As IEnumerable(Of String)
+        Select Case strKind
+            Case "Crossword"
+                Dim objCrossword As CCrosswordActivity = Activity(Of CCrosswordActivity)()
+                colText = Letters(objCrossword.CrosswordTable).Values.Concat(objCrossword.MyCrosswords.Cast(Of CCrossword).Select(Function(w) w.ModifiedWord))
+            Case "Framework"
+                Dim objFramework As CFrameworkActivity = Activity(Of CFrameworkActivity)()
+                colText = Letters(objFramework.CrosswordTable).Values.Concat(objFramework.MyCrosswords.Cast(Of CFrameWord).Select(Function(w) w.ModifiedWord))
+            Case "Lined"
+                Dim objLined As CLinedActivity = Activity(Of CLinedActivity)()
+                m_program.Ui(Sub() objLined.General.RemovePunctuation = "Yes")
+                colText = objLined.ActivityDataTable.Cells.Cast(Of CCell).Select(Function(c) Label(c, "question"))
+                Assert.Contains("TWAS", colText)
+            Case Else
+                colText = CType(Field(Activity(Of CAlphabetSoupActivity)(), "ActivityDataTable"), CTable).Cells.Cast(Of CCell).Select(Function(c) Label(c, "question"))
+        End Select
+        Assert.DoesNotContain(colText, Function(s) s.IndexOfAny({"'"c, "-"c}) >= 0)
+        m_program.CloseWorksheet()
+        Assert.Empty(m_program.TakeErrors())
+    End Sub
+
+    ''' <summary>Each Alphabet Soup ring goes round the letters that fill the middle column.</summary>
+    <Fact>
+    Public Sub AlphabetSoupRingsTheWordOnTheMiddleColumn()
+        Dim astrList As New List(Of String)({"abcdefghij", "ten letters"})
+        For i As Integer = 1 To 20
+            astrList.AddRange({"a", "one letter"})
+        Next
+        WriteWordList("One Letter", astrList.ToArray)
+        OpenFromTree("Alphabet Soup")
+        PickWordList("One Letter")
+        Dim objSoup As CAlphabetSoupActivity = Activity(Of CAlphabetSoupActivity)()
+        For Each objPage As CTable In CType(Field(objSoup, "ActivityPageTables"), CTableCollection)
+            Assert.Equal(objPage.Rows.Count, objPage.Capsules.Count)
+            For i As Integer = 0 To objPage.Rows.Count - 1
+                Dim objMiddle As CLabel = objPage.Rows(i).Labels.Cast(Of CLabel).Single(Function(l) l.Answer)
+                Assert.InRange(objMiddle.Left + objMiddle.Width / 2, objPage.Capsules(i).X1, objPage.Capsules(i).X2)
+            Next
+        Next
+        m_program.CloseWorksheet()
+        Assert.Empty(m_program.TakeErrors())
+    End Sub
+
+    ''' <summary>A word listed twice gets two rows, and the words after it keep theirs.</summary>
+    <Fact>
+    Public Sub AlphabeticalOrderGivesARepeatedWordOneRowPerEntry()
+        WriteWordList("Repeated Word", "rain", "water", "rain", "water", "snow", "cold", "wind", "air", "fog", "mist")
+        OpenFromTree("Alphabetical Order")
+        PickWordList("Repeated Word")
+        Dim objOrder As CAlphabeticalActivity = Activity(Of CAlphabeticalActivity)()
+        Assert.Equal({"FOG", "RAIN", "RAIN", "SNOW", "WIND"}, objOrder.ActivityDataTable.Cells.Cast(Of CCell).Select(Function(c) Label(c, "answer")))
+        m_program.CloseWorksheet()
         Assert.Empty(m_program.TakeErrors())
     End Sub
 

@@ -405,6 +405,59 @@ Public Class WorksheetKindsCTests
         Assert.Equal(intTabs, m_program.Ui(Function() Workspace.tabWorkspace.TabPages.Count))
     End Sub
 
+    ''' <summary>
+    ''' A one-letter line keeps its letter, and a word wider than a line is broken over lines with
+    ''' none of its letters lost, on each text worksheet.
+    ''' </summary>
+    <Fact>
+    Public Sub AOneLetterLineAndAWordWiderThanALineAreLaidOutWhole()
+        Dim strText As String = "I" & vbCrLf & "am here, at last." & vbCrLf & New String("w"c, 300) & " ends." & vbCrLf
+        Dim strFile As String = Path.Combine(Workspace.AppSettings.TextFilesFolder, "Kinds C Narrow.txt")
+        File.WriteAllText(strFile, strText)
+        Try
+            For Each strKind As String In {"Cloze", "Cryptogram", "Punctuation"}
+                OpenFromTree(strKind)
+                PickDataFile("Kinds C Narrow")
+                Dim astrLines() As String = m_program.Ui(Function() CType(CType(Workspace.ActiveActivity, Object).TextPages, CTextPageCollection).Cast(Of CTextPage) _
+                                                         .SelectMany(Function(p) p.TextLines.Cast(Of CTextLine)).Select(Function(l) l.Text).ToArray)
+                Assert.Equal("I", astrLines(0).Trim)
+                Assert.Equal(strText.Replace(vbCrLf, "").Replace(" ", ""), String.Concat(astrLines).Replace(" ", ""))
+                m_program.CloseWorksheet()
+            Next
+            Assert.Empty(m_program.TakeErrors())
+        Finally
+            File.Delete(strFile)
+        End Try
+    End Sub
+
+    ''' <summary>A reopened cloze keeps the blanks chosen in the Cloze Editor when it is generated again.</summary>
+    <Fact>
+    Public Sub ReopenedClozeKeepsItsBlanksOnGenerate()
+        Dim strPath As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".vws")
+        Try
+            OpenFromTree("Cloze")
+            PickDataFile("How Bees")
+            m_program.Drive("FClozeEditor", Sub(frm)
+                                                CType(frm, FClozeEditor).cboIncrement.SelectedItem = "10"
+                                                CType(frm, FClozeEditor).btnOK.PerformClick()
+                                            End Sub)
+            PressEllipsis("General", "Cloze Editor")
+            Dim objSaved As CClozeActivity = Activity(Of CClozeActivity)()
+            m_program.Ui(Function() objSaved.SaveDataToXML(strPath, False))
+            m_program.Ui(Sub() Workspace.LoadActivity("Cloze", strPath))
+            Dim objOpened As CClozeActivity = Activity(Of CClozeActivity)()
+            Assert.NotSame(objSaved, objOpened)
+            m_program.Click("btnGenerate")
+            Assert.Equal(objSaved.General.ClozeCutWords, objOpened.General.ClozeCutWords)
+            Assert.Equal(PageText(objSaved.ModifiedTextPages), PageText(objOpened.ModifiedTextPages))
+            m_program.CloseWorksheet()
+            m_program.CloseWorksheet()
+            Assert.Empty(m_program.TakeErrors())
+        Finally
+            File.Delete(strPath)
+        End Try
+    End Sub
+
     ''' <summary>A saved cryptogram reopens with the same cipher rather than a new one.</summary>
     <Fact>
     Public Sub ReopenedCryptogramKeepsItsCipher()

@@ -100,10 +100,7 @@ Public Class CDataCollection
             If index > (Count - 1) Or index < 0 Then
               MessageBox.Show("Index not valid!")
             Else
-              Me.List.RemoveAt(index)
-              For i As Integer = index To Count - 1
-                CType(Me.List(i), CDataItem).Index = i
-              Next
+              Remove(index)
             End If
             Exit For
           End If

@@ -57,10 +57,7 @@ Public Class CTableCollection
                         If iIndex > Count - 1 Or iIndex < 0 Then
                             System.Windows.Forms.MessageBox.Show("Index not valid!")
                         Else
-                            MyBase.List.RemoveAt(iIndex)
-                            For i As Integer = iIndex To Count - 1
-                                CType(MyBase.List.Item(i), CTable).Index = i
-                            Next
+                            Remove(iIndex)
                         End If
                         ' Stops at the first table with this key. Enumeration must not continue
                         ' after RemoveAt changes the list.

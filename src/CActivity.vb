@@ -1142,6 +1142,7 @@ Public Class CActivity
             LoadingProperties = False
 
         Catch exp As Exception
+            LoadingProperties = False
             MExceptionHandler.HandleException(m_strModuleName, exp)
         Finally
 
@@ -1645,6 +1646,7 @@ Public Class CActivity
             objNavigator = Nothing
 
         Catch exp As Exception
+            LoadingProperties = False
             MExceptionHandler.HandleException(m_strModuleName, exp)
         End Try
 

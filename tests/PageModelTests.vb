@@ -122,6 +122,28 @@ Public Class PageModelTests
         End Try
     End Sub
 
+    ''' <summary>A saved header picture that is no longer a picture is reported, and the worksheet's later changes redraw it.</summary>
+    <Fact>
+    Public Sub ASettingThatCannotBeAppliedLeavesLaterChangesRedrawing()
+        Dim strPicture As String = Path.GetTempFileName()
+        Dim strFile As String = Path.GetTempFileName()
+        Try
+            Using objImage As New Bitmap(4, 3)
+                objImage.Save(strPicture, Imaging.ImageFormat.Png)
+            End Using
+            Dim objSaved As New CActivity
+            objSaved.Headers.FirstPageHeader.HeaderPicture.ImagePath = strPicture
+            WriteHeadersAndFooters(objSaved, strFile)
+            File.WriteAllText(strPicture, "not a picture")
+            Dim objLoaded As New CActivity
+            objLoaded.LoadCommonActivitySettings(strFile)
+            Assert.False(objLoaded.LoadingProperties)
+        Finally
+            File.Delete(strPicture)
+            File.Delete(strFile)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' The envelope and the four sections as CActivity.SaveDataToXML writes them (that method also
     ''' needs the main window, which these tests do not start).

@@ -231,6 +231,13 @@ ByVal ppea As System.Drawing.Printing.PrintPageEventArgs)
             ' page starts at a whole word.
             sfmt.Trimming = StringTrimming.Word
 
+            ' Pages before the first page of a chosen range are measured and dropped, not printed.
+            Do While iPageNumber < iStartPage AndAlso strPrintText.Length > 0
+                g.MeasureString(strPrintText, fnt, rectText.Size, sfmt, nChars, nLines2)
+                strPrintText = strPrintText.Substring(nChars)
+                iPageNumber = iPageNumber + 1
+            Loop
+
             ' If no charactes remain, cancel pagination. 
             If (strPrintText.Length = 0) Then
                 ' Empty text cancels the job, so no blank page is produced.

@@ -1043,7 +1043,7 @@ NextRepeat:
                         blnRepeat = True
                         ' Each row hides intHide positions, and no two rows may share the same
                         ' hidden-set string. A word of n letters needs n distinct strings. With
-                        ' intHide of at least one there are always at least n ordered choices, so
+                        ' intHide of at least one there are always at least n different sets, so
                         ' the loop ends.
                         While blnRepeat
                             'Randomize the letter position number

@@ -371,7 +371,7 @@ Public Class CActivity
             ' row.
             Randomize()
 
-            Dim intRow As Integer = CInt(Int((tblData.Rows.Count - 1) * Rnd()))
+            Dim intRow As Integer = CInt(Int(tblData.Rows.Count * Rnd()))
 
             ' Set so that changing the quotation does not trigger a refresh.
             LoadingProperties = True

@@ -321,6 +321,30 @@ Public Class ViewToolsHelpTests
         Assert.Empty(m_program.TakeErrors())
     End Sub
 
+    ''' <summary>A new worksheet's quotation is drawn from every riddle of the riddles file, the last one too.</summary>
+    <Fact>
+    Public Sub NewWorksheetQuotationsComeFromEveryRiddle()
+        Dim strRiddles As String = Path.GetTempFileName()
+        Dim strKept As String = Workspace.AppSettings.RiddlesFile
+        File.WriteAllText(strRiddles, "<QuotationsAndRiddles xmlns=""Contoso Ltd""><Item>First riddle.</Item><Item>Last riddle.</Item></QuotationsAndRiddles>")
+        Try
+            OpenWorksheet("Word Search")
+            Dim lstSeen As New HashSet(Of String)
+            For intTry As Integer = 1 To 40
+                lstSeen.Add(m_program.Ui(Function()
+                                             Workspace.AppSettings.RiddlesFile = strRiddles
+                                             Activity.GetNewQuotation()
+                                             Return Activity.Headers.FirstPageHeader.Quotation.QuotationText
+                                         End Function))
+                Threading.Thread.Sleep(20)
+            Next
+            Assert.Equal({"First riddle.", "Last riddle."}, lstSeen.OrderBy(Function(s) s).ToArray)
+        Finally
+            m_program.Ui(Sub() Workspace.AppSettings.RiddlesFile = strKept)
+            File.Delete(strRiddles)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub CalendarShowsTodayAndCloses()
         Dim dtmShown As Date

@@ -600,6 +600,15 @@ Public Class CActivity
                 PauseForEvents(100)
             End With
 
+            ' Tabs and worksheets are found by file name, so a name that another tab already
+            ' has is refused, as Open refuses it.
+            For Each objActivity As CActivity In MStart.Workspace.Activities
+                If objActivity IsNot Me AndAlso objActivity.ActivityTitle = Path.GetFileName(strFilePath) Then
+                    MessageBox.Show("A worksheet with that file name is already open.", MStart.Workspace.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    Return False
+                End If
+            Next
+
             ' Path and title are updated before writing, so they keep the new name even if the
             ' save fails.
             ActivityFilePath = strFilePath

@@ -198,6 +198,27 @@ Public Class WorksheetFileTests
         m_program.Click("btnClose")
     End Sub
 
+    ''' <summary>Save As refuses the file name of a worksheet open in another tab, from another folder too, as Open does.</summary>
+    <Fact>
+    Public Sub SaveAsRefusesTheFileNameOfAnotherTab()
+        Dim strOther As String = Path.Combine(Path.GetTempPath, "saveas-" & Guid.NewGuid.ToString("N").Substring(0, 6))
+        Directory.CreateDirectory(strOther)
+        NewWorksheet("Word Jumbles")
+        AnswerFileDialog("Same name")
+        m_program.Click("btnSaveAs")
+        NewWorksheet("Word Jumbles")
+        Dim astrTabs As String() = TabTitles()
+        m_program.Messages.Clear()
+        AnswerFileDialog(Path.Combine(strOther, "Same name"))
+        m_program.Click("btnSaveAs")
+        Assert.Equal(astrTabs, TabTitles)
+        Assert.Contains("already open", String.Join(" ", m_program.Messages))
+        Assert.False(File.Exists(Path.Combine(strOther, "Same name.vws")))
+        Assert.Empty(m_program.TakeErrors())
+        m_program.CloseWorksheet()
+        m_program.CloseWorksheet()
+    End Sub
+
     ''' <summary>The selected tab's close cross, clicked with the mouse.</summary>
     Private Sub PressTabClose()
         Dim ptClose As Point = m_program.Ui(Function()

@@ -2058,6 +2058,8 @@ Public Class CActivity
             End Try
 
             PageSetupDialog.Document = PrintDoc
+            ' The dialog writes into PrintDoc's own settings, so a copy is kept for a refused paper.
+            Dim objEarlierSettings As PageSettings = CType(PrintDoc.DefaultPageSettings.Clone, PageSettings)
             ' PageSettings margins are in hundredths of an inch. On metric regions they are
             ' multiplied by 2.54 before the dialog shows them, so 100 becomes 254. They are
             ' divided back only when the dialog is cancelled; after OK the dialog's values are
@@ -2074,6 +2076,7 @@ Public Class CActivity
             If eResult = DialogResult.OK Then
                 ' Custom paper sizes are refused, and the earlier page settings stay on PrintDoc.
                 If PageSetupDialog.PageSettings.PaperSize.Kind = PaperKind.Custom Then
+                    PrintDoc.DefaultPageSettings = objEarlierSettings
                     MessageBox.Show("The selected paper size is not supported.", "Page Setup", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return False
                 End If

@@ -38,6 +38,25 @@ Public Class PrintTests
         Assert.Empty(m_program.TakeErrors())
     End Sub
 
+    ''' <summary>A paper of the Custom kind (11x14 on this printer) is refused, and the worksheet keeps the paper it had.</summary>
+    <Fact>
+    Public Sub PageSetupRefusesACustomPaperAndKeepsThePaperItHad()
+        Dim objActivity As CActivity = OpenWorksheet("Word Search")
+        Dim strPaper As String = objActivity.PrintDoc.DefaultPageSettings.PaperSize.PaperName
+        m_program.Handlers("DialogForm") = Sub(frm)
+                                                m_program.Handlers.Remove("DialogForm")
+                                                Dim objSizes As ComboBox = Controls(Of ComboBox)(frm).First(Function(c) c.Items.Count > 0)
+                                                objSizes.SelectedIndex = objSizes.Items.IndexOf("11x14")
+                                                Controls(Of Button)(frm).First(Function(b) b.Text = "OK").PerformClick()
+                                            End Sub
+        m_program.Messages.Clear()
+        m_program.Click("btnPageSetup")
+        Assert.Contains("not supported", String.Join(" ", m_program.Messages))
+        Assert.NotEqual("11x14", strPaper)
+        Assert.Equal(strPaper, objActivity.PrintDoc.DefaultPageSettings.PaperSize.PaperName)
+        Assert.Empty(m_program.TakeErrors())
+    End Sub
+
     <Fact>
     Public Sub PrintsTheWorksheetWithoutAndTheAnswerKeyWithTheAnswers()
         Dim objActivity As CActivity = OpenWorksheet("Word Search")

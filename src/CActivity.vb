@@ -540,9 +540,8 @@ Public Class CActivity
     End Sub
 
     ''' <summary>
-    ''' Saves to the current path, or asks for one through SaveAs when there is none. Returns False
-    ''' when nothing was saved. A stored path whose file no longer exists also returns False and
-    ''' does not fall back to SaveAs.
+    ''' Saves to the current path, or asks for one through SaveAs when there is none or its file
+    ''' no longer exists. Returns False when nothing was saved.
     ''' </summary>
     Public Function Save() As Boolean
 
@@ -559,6 +558,8 @@ Public Class CActivity
                         ActivityIsDirty = False
                         Return True
                     End If
+                Else
+                    Return SaveAs()
                 End If
             End If
 

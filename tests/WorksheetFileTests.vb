@@ -219,6 +219,22 @@ Public Class WorksheetFileTests
         m_program.CloseWorksheet()
     End Sub
 
+    ''' <summary>File > Save of a worksheet whose file was moved away since it was saved asks for a name, as Save As does.</summary>
+    <Fact>
+    Public Sub SaveOfAWorksheetWhoseFileIsGoneAsksForAName()
+        Dim strFolder As String = Workspace.AppSettings.WorksheetsFolder
+        NewWorksheet("Word Jumbles")
+        AnswerFileDialog("Moved away")
+        m_program.Click("btnSaveAs")
+        File.Move(Path.Combine(strFolder, "Moved away.vws"), Path.Combine(strFolder, "Moved away.old"))
+        AnswerFileDialog("Saved again")
+        m_program.Click("btnSave")
+        Assert.True(File.Exists(Path.Combine(strFolder, "Saved again.vws")))
+        Assert.Contains("Saved again.vws", TabTitles)
+        Assert.Empty(m_program.TakeErrors())
+        m_program.CloseWorksheet()
+    End Sub
+
     ''' <summary>The selected tab's close cross, clicked with the mouse.</summary>
     Private Sub PressTabClose()
         Dim ptClose As Point = m_program.Ui(Function()

@@ -329,10 +329,10 @@ Public Class ViewToolsHelpTests
         File.WriteAllText(strRiddles, "<QuotationsAndRiddles xmlns=""Contoso Ltd""><Item>First riddle.</Item><Item>Last riddle.</Item></QuotationsAndRiddles>")
         Try
             OpenWorksheet("Word Search")
+            m_program.Ui(Sub() Workspace.AppSettings.RiddlesFile = strRiddles)
             Dim lstSeen As New HashSet(Of String)
             For intTry As Integer = 1 To 40
                 lstSeen.Add(m_program.Ui(Function()
-                                             Workspace.AppSettings.RiddlesFile = strRiddles
                                              Activity.GetNewQuotation()
                                              Return Activity.Headers.FirstPageHeader.Quotation.QuotationText
                                          End Function))
